@@ -1,0 +1,6 @@
+namespace Dravarel.Adk.UI {
+    /// <summary>
+    /// Handler for snap events.
+    /// </summary>
+    public delegate void SnapEventHandler(object sender, SnapEventArgs e);
+}

@@ -1,0 +1,30 @@
+using Dravarel.Adk;
+
+namespace Dravarel.AdkImp
+{
+    /// <summary>
+    /// Holds a link attribute datum with a before-start index of -1.
+    /// </summary>
+    sealed class AdkLinkAttributeDatumEnumerator : System.Collections.IEnumerator
+    {
+        AdkDocument m_document;
+        AdkLinkAttributeDatum m_datum;
+        int m_index;
+
+        /// <summary>
+        /// Output shows this enumerator followed by its document in parentheses.
+        /// </summary>
+        public sealed override string ToString ()
+        {
+            string str1 = this.m_document.ToString();
+            string str2 = base.ToString();
+            return string.Format("{0} ({1})", (object) str2, (object) str1);
+        }
+        internal AdkLinkAttributeDatumEnumerator  (AdkDocument document, AdkLinkAttributeDatum datum)
+        {
+            this.m_document = document;
+            this.m_datum = datum;
+            this.m_index = -1;
+        }
+    }
+}

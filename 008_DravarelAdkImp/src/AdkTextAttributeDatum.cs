@@ -1,0 +1,71 @@
+using System;
+using System.Collections;
+
+namespace Dravarel.AdkImp
+{
+	internal sealed partial class AdkTextAttributeDatumEnumerator : IEnumerator
+	{
+		/// <summary>
+		/// Includes the document name so enumerators over different documents are told apart when
+		/// debugging.
+		/// </summary>
+		public sealed override string ToString()
+		{
+			string name = m_document.ToString();
+			return String.Format("{0} ({1})", base.ToString(), name);
+		}
+
+		internal AdkTextAttributeDatumEnumerator(AdkDocument document, AdkTextAttributeDatum datum)
+		{
+			m_document = document;
+			m_datum    = datum;
+			m_index    = -1;
+		}
+
+		private AdkDocument                m_document;
+		private AdkTextAttributeDatum    m_datum;
+		private int                        m_index;
+	}
+
+
+	internal sealed partial class AdkTextAttributeDatumFreeEnumerator : IEnumerator
+	{
+		public sealed override string ToString()
+		{
+			return String.Format("{0}", base.ToString());
+		}
+
+		/// <summary>
+		/// The index stops at Count, so calls past the end keep returning false; with Count 0 the
+		/// first call returns false.
+		/// </summary>
+		public bool MoveNext()
+		{
+			int count = m_datum.Count;
+			if (m_index < count)
+			{
+				m_index = m_index + 1;
+			}
+
+			return (m_index < count);
+		}
+
+		public void Reset()
+		{
+			// Returns to the start position before the first element; MoveNext is needed again
+			// before Current.
+			m_index = -1;
+		}
+
+		internal AdkTextAttributeDatumFreeEnumerator(AdkDocument document, AdkTextAttributeDatumFree datum)
+		{
+			m_document = document;
+			m_datum    = datum;
+			m_index    = -1;
+		}
+
+		private AdkDocument                    m_document;
+		private AdkTextAttributeDatumFree    m_datum;
+		private int                            m_index;
+	}
+}
