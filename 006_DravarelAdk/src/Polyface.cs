@@ -1,7 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using Dravarel.Adk.Internal.Globals;
+using static Dravarel.Adk.Internal.Globals;
 using Dravarel.Adk.Sweepers;
 
 namespace Dravarel.Adk {

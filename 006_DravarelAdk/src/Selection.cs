@@ -11,7 +11,7 @@ namespace Dravarel.Adk {
    [System.ComponentModel.TypeConverter(typeof(System.ComponentModel.ExpandableObjectConverter))]
    [System.ComponentModel.Description("Represents a MicroGDS selection, a set of primitives or objects")]
    public class Selection : ILayerSet, IObjSet, IPrimitiveSet, System.IDisposable {
-      private ISelection grin;
+      private Internal.ISelection grin;
 
       #region constructors
 
@@ -19,7 +19,7 @@ namespace Dravarel.Adk {
       /// This adopts an existing implementation. The public constructor asks the document for a new
       /// empty one.
       /// </summary>
-      internal Selection(ISelection implementation) {
+      internal Selection(Internal.ISelection implementation) {
          grin = implementation;
       }
       public Selection(Document doc) {

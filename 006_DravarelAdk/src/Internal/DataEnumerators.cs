@@ -1,5 +1,4 @@
 using System;
-using Dravarel.MGDS.Automation;
 
 namespace Dravarel.Adk.Internal
 {

@@ -1,5 +1,4 @@
 using System;
-using Dravarel.MGDS.Automation;
 
 namespace Dravarel.Adk.UI
 {
@@ -513,11 +512,11 @@ namespace Dravarel.Adk.UI
 					throw new ArgumentNullException("layer");
         
 				if((hitGeometry & HitGeometry.Obj) == HitGeometry.Obj 
-					&& layer == null)
+					&& obj == null)
 					throw new ArgumentNullException("obj");
         
 				if((hitGeometry & HitGeometry.Primitive) == HitGeometry.Primitive 
-					&& layer == null)
+					&& primitive == null)
 					throw new ArgumentNullException("primitive");
 			}
         
