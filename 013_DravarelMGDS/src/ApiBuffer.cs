@@ -81,4 +81,10 @@ namespace Dravarel.MGDS
     private string m_name;
     unsafe private void * m_apib;
   }
+
+  /// <summary>Function codes of the native API buffers</summary>
+  internal static class MgCmdBufferItem
+  {
+    public const int MG_COMPNT_PLINK = 1;
+  }
 }

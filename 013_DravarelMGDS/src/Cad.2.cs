@@ -1351,7 +1351,7 @@ namespace Dravarel.MGDS
         /// <param name='prompt'>The prompt to show.</param>
         /// <param name='snapType'>The <see cref="Dravarel.MGDS.Snap"/> type to use.</param>
         /// <returns>The snapping aspect of the position.</returns>
-        public static Snapped GetArg(out Vector argPos, ref string snap, string prompt, Snap snapType)
+        public static Snapped GetArg(out Vector argPos, ref string snap, string prompt, Snap snapType = Snap.GNone)
         {
             // As in DragSelection, snap seeds the buffer and the result replaces it. A retry
             // repeats the native call, so the position is requested again on that pass.

@@ -1,6 +1,6 @@
 using System.Runtime.InteropServices;
 using System.Text;
-using Dravarel.MGDS.Cad;
+using static Dravarel.MGDS.Cad;
 
 namespace Dravarel.MGDS
 {
@@ -14,7 +14,7 @@ namespace Dravarel.MGDS
       "Microsoft.Naming",
       "CA1710:IdentifiersShouldHaveCorrectSuffix")]
 
-    internal class MCad
+    internal partial class MCad
     {
         // this group of functions
         #region cad functions

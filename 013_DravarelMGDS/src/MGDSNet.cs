@@ -215,10 +215,12 @@ namespace Dravarel.MGDS {
 		/// the view is 2D.
 		/// </summary>
 		TwoD=	2,
+		wdTwoDim=	TwoD,
 		/// <summary>
 		/// the view is 3D.
 		/// </summary>
-		ThreeD=	3
+		ThreeD=	3,
+		wd3Dim=	ThreeD
 	}
 	/// <summary>
 	/// see view types

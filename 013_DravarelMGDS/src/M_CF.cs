@@ -259,4 +259,11 @@ namespace Dravarel.MGDS {
         /// </summary>
         private M_CF() {}
     }
+
+    /// <summary>The Win32 RECT the metafile calls take.</summary>
+    [StructLayout(LayoutKind.Sequential)]
+    struct RECT {
+        public int left, top, right, bottom;
+        public RECT(ref System.Drawing.Rectangle r) { left = r.Left; top = r.Top; right = r.Right; bottom = r.Bottom; }
+    }
 }

@@ -541,7 +541,7 @@ namespace Dravarel.MGDS
                 ApiErrorException("Cad.CreateFile");
         }
 
-        public static void CreateLayer(string layName, string nameOfAlias)
+        public static void CreateLayer(string layName, string nameOfAlias = "")
         {
             MCad.CadClearErrors();
             int ret = MCad.CadCreateLayerW(layName, nameOfAlias);
