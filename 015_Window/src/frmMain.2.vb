@@ -622,8 +622,8 @@ Partial Friend Class frmMain
             ' the width.
             Grid1.Cols = 2
             Grid1.Rows = 3
-            Grid1.set_ColWidth(1, 600)
-            Grid1.set_ColAlignment(1, 2)   '2003/06/20
+            Grid1.ColWidth(1) = 600
+            Grid1.ColAlignment(1) = 2   '2003/06/20
             Dim gg As Integer
             For gg = 1 To 5
                 IconBox(gg).Visible = False
@@ -685,8 +685,8 @@ Partial Friend Class frmMain
 
             Grid1.Col = 0
             Grid1.Row = 1
-            Grid1.set_ColWidth(0, 530)
-            Grid1.set_FixedAlignment(0, 2) '2002/05/16
+            Grid1.ColWidth(0) = 530
+            Grid1.FixedAlignment(0) = 2 '2002/05/16
             Grid1.Text = "窓種類" '2002/05/16
 
             Grid1.Col = 1

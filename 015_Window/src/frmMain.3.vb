@@ -138,12 +138,12 @@ subexit:
             ' (1..n) and slot 0 stays unused.
             strOpenList = New String(shtWinNo) {}
             For nLoop = 1 To CInt(WndNo.Text)
-                Grid1.set_ColWidth(nLoop, 600)
-                Grid1.set_FixedAlignment(nLoop, 2)
+                Grid1.ColWidth(nLoop) = 600
+                Grid1.FixedAlignment(nLoop) = 2
 
                 Grid1.Row = 0
                 Grid1.Col = nLoop
-                Grid1.set_ColAlignment(nLoop, 2)
+                Grid1.ColAlignment(nLoop) = 2
 
                 Grid1.Text = Str(nLoop)
 
@@ -175,16 +175,16 @@ subexit:
 
             Grid1.Row = 0
             Grid1.Col = shtWinNo + 1
-            Grid1.set_ColWidth(shtWinNo + 1, 700)
+            Grid1.ColWidth(shtWinNo + 1) = 700
             Grid1.Text = "合計"
-            Grid1.set_FixedAlignment(shtWinNo + 1, 2)
+            Grid1.FixedAlignment(shtWinNo + 1) = 2
 
             Grid1.Row = 1
             Grid1.Text = ""
             Grid1.Row = 2
             ' Row 2 of the total column is the current cell when ChangeTotal runs.
             ChangeTotal()
-            Grid1.set_ColAlignment(shtWinNo + 1, 2)
+            Grid1.ColAlignment(shtWinNo + 1) = 2
 
             Call Cad.GetAttVal("R*HD", HoudateD)
 
@@ -683,12 +683,12 @@ subexit:
             ' and width.
             strOpenList = New String(nWndCount) {}
             For nCol = 1 To nWndCount
-                Grid1.set_ColWidth(nCol, 600)
-                Grid1.set_FixedAlignment(nCol, 2)
+                Grid1.ColWidth(nCol) = 600
+                Grid1.FixedAlignment(nCol) = 2
 
                 Grid1.Row = 0
                 Grid1.Col = nCol
-                Grid1.set_ColAlignment(nCol, 2)
+                Grid1.ColAlignment(nCol) = 2
 
                 Grid1.Text = Str(nCol)
 
@@ -714,17 +714,17 @@ subexit:
 
             Grid1.Row = 0
             Grid1.Col = nWndCount + 1
-            Grid1.set_ColWidth(nWndCount + 1, 700)
+            Grid1.ColWidth(nWndCount + 1) = 700
             Grid1.Text = "合計"
             ' After the loop nCol equals nWndCount + 1, so this alignment is applied to the total
             ' column, not to a window column.
-            Grid1.set_FixedAlignment(nCol, 2)
+            Grid1.FixedAlignment(nCol) = 2
 
             Grid1.Row = 1
             Grid1.Text = ""
             Grid1.Row = 2
             ChangeTotal()
-            Grid1.set_ColAlignment(nCol, 2)
+            Grid1.ColAlignment(nCol) = 2
 
             WndLCount = CShort(WndNo.Text)
 

@@ -141,6 +141,13 @@ Imports Dravarel.MGDS.Cad
 	Private LWidth As Double
 	Private FrmWidth As Double
 	Private HWidth As Double
+	Private strOpenList() As String 'Hinge side (左/右) of each unit, by grid column
+	Private lngType() As Integer 'Unit type 1-5 of each unit, by grid column
+	Private dblWidth() As Double 'Width of each unit, by grid column
+	Private blnIsRensou, blnIsOnlyKataBiraki, blnCmdFlag As Boolean
+	Private lngCurGrid As Integer 'Grid column picked last
+	Private strWindName As String 'Unit type name of the picked column
+	Private WndNoOld, WndWidOld, WndHeightOld, JambWidOld, JambThickOld, HoudateOld As Double
 	
 	''' <summary>
 	''' A Declare without Unicode or Auto marshals strings as ANSI. The StringBuilder must have a
