@@ -26,6 +26,7 @@ Dravarel.BuildStamp.Copyright_2012)]
 // Revision
 //
 [assembly: AssemblyVersion("8.0." + Dravarel.BuildStamp.StampString + ".0")]
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("MGDSNet.Tests")]
 
 namespace Dravarel
 {
