@@ -8,5 +8,9 @@ Namespace My
         
         Public Sub New()
         End Sub
+
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.Tile.frmMain
+        End Sub
     End Class
 End Namespace
