@@ -1,0 +1,273 @@
+// Stand-in for the CAD program's kernel under 008 Dravarel.AdkImp: the native entry points and
+// native types that 008's managed half calls (the kernel itself, a host, is not rebuilt). A native
+// document (AdkDoc) holds a handle to an in-memory Drawing (Drawing.cs); records are addressed by
+// their ulong id, as 008's wrappers keep them.
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Runtime.InteropServices;
+using System.Text;
+using AdkKernel;
+
+/// <summary>A native document: a handle to its drawing.</summary>
+public struct AdkDoc { public IntPtr drawing; }
+
+/// <summary>A native document seen read-only; laid out as AdkDoc.</summary>
+public struct ConstMGDSDocument { public IntPtr drawing; }
+
+/// <summary>The native application.</summary>
+public struct AdkApp { public double rasterCache; }
+
+public static unsafe class AdkNative
+{
+    static double s_rasterCache = 0.25;
+
+    public static AdkDoc* Wrap(Drawing d)
+    {
+        var doc = (AdkDoc*)Marshal.AllocHGlobal(sizeof(AdkDoc));
+        doc->drawing = GCHandle.ToIntPtr(GCHandle.Alloc(d));
+        return doc;
+    }
+
+    public static Drawing Drawing(AdkDoc* doc)
+    {
+        return (Drawing)GCHandle.FromIntPtr(doc->drawing).Target;
+    }
+
+    public static AdkDoc* CreateDocument(string name) { return Wrap(new Drawing(name)); }
+
+    /// <summary>Opens a drawing file; a file that is no drawing throws InvalidDataException.</summary>
+    public static AdkDoc* OpenDocument(string path) { return Wrap(AdkKernel.Drawing.Load(path)); }
+
+    public static AdkDoc* ReadDocument(string name, Stream stream)
+    {
+        Drawing d = AdkKernel.Drawing.Read(new StreamReader(stream, Encoding.UTF8));
+        d.Recs[0].Props["name"] = name;
+        d.Modified = true;
+        return Wrap(d);
+    }
+
+    public static void CloseDocument(AdkDoc* doc)
+    {
+        if (doc == null) return;
+        GCHandle h = GCHandle.FromIntPtr(doc->drawing);
+        foreach (Rec r in ((Drawing)h.Target).Recs.Values)
+            if (r.NamePtr != IntPtr.Zero) Marshal.FreeHGlobal(r.NamePtr);
+        h.Free();
+        Marshal.FreeHGlobal((IntPtr)doc);
+    }
+
+    public static void Save(AdkDoc* doc, string path) { Drawing(doc).Save(path); }
+
+    /// <summary>Writes the given top records (0: the whole document) as a drawing file to a stream.</summary>
+    public static void Write(AdkDoc* doc, Stream stream, ulong[] tops)
+    {
+        var w = new StreamWriter(stream, new UTF8Encoding(false));
+        Drawing(doc).Write(w, tops);
+        w.Flush();
+    }
+
+    public static string PathOf(AdkDoc* doc) { return Drawing(doc).Path; }
+    public static bool IsModified(AdkDoc* doc) { return Drawing(doc).Modified; }
+
+    public static ulong[] Children(AdkDoc* doc, ulong parent, RecKind kind)
+    {
+        Drawing d = Drawing(doc);
+        var list = new List<ulong>();
+        foreach (ulong c in d.Get(parent).Children)
+            if (d.Recs[c].Kind == kind) list.Add(c);
+        return list.ToArray();
+    }
+
+    public static ulong NewRecord(AdkDoc* doc, ulong parent, RecKind kind, ulong before)
+    {
+        return Drawing(doc).Add(parent, kind, before).Id;
+    }
+
+    public static ulong CopyRecord(AdkDoc* from, ulong rec, AdkDoc* to, ulong parent, ulong before)
+    {
+        return Drawing(to).CopyFrom(Drawing(from), rec, parent, before).Id;
+    }
+
+    public static void MoveRecord(AdkDoc* doc, ulong rec, ulong parent, ulong before) { Drawing(doc).Move(rec, parent, before); }
+    public static void DeleteRecord(AdkDoc* doc, ulong rec) { Drawing(doc).Delete(rec); }
+
+    public static bool IsDeleted(AdkDoc* doc, ulong rec)
+    {
+        Rec r;
+        return doc == null || !Drawing(doc).Recs.TryGetValue(rec, out r) || r.Deleted;
+    }
+
+    public static ulong ParentOf(AdkDoc* doc, ulong rec) { return Drawing(doc).Get(rec).Parent; }
+    public static RecKind KindOf(AdkDoc* doc, ulong rec) { return Drawing(doc).Get(rec).Kind; }
+
+    /// <summary>A property's text, or null when it is not set.</summary>
+    public static string GetText(AdkDoc* doc, ulong rec, string key)
+    {
+        string v;
+        return Drawing(doc).Get(rec).Props.TryGetValue(key, out v) ? v : null;
+    }
+
+    /// <summary>Sets a property; null removes it. The drawing becomes modified.</summary>
+    public static void SetText(AdkDoc* doc, ulong rec, string key, string value)
+    {
+        Drawing d = Drawing(doc);
+        Rec r = d.Get(rec);
+        if (value == null) r.Props.Remove(key); else r.Props[key] = value;
+        if (key == "name" && r.NamePtr != IntPtr.Zero) { Marshal.FreeHGlobal(r.NamePtr); r.NamePtr = IntPtr.Zero; }
+        d.Modified = true;
+    }
+
+    public static double GetNumber(AdkDoc* doc, ulong rec, string key, double dflt)
+    {
+        string v = GetText(doc, rec, key);
+        return v == null ? dflt : double.Parse(v, CultureInfo.InvariantCulture);
+    }
+
+    public static void SetNumber(AdkDoc* doc, ulong rec, string key, double value)
+    {
+        SetText(doc, rec, key, value.ToString("R", CultureInfo.InvariantCulture));
+    }
+
+    /// <summary>A list of numbers, empty when the property is not set.</summary>
+    public static double[] GetNumbers(AdkDoc* doc, ulong rec, string key)
+    {
+        string v = GetText(doc, rec, key);
+        if (string.IsNullOrEmpty(v)) return new double[0];
+        string[] parts = v.Split(' ');
+        var a = new double[parts.Length];
+        for (int i = 0; i < parts.Length; i++) a[i] = double.Parse(parts[i], CultureInfo.InvariantCulture);
+        return a;
+    }
+
+    public static void SetNumbers(AdkDoc* doc, ulong rec, string key, double[] values)
+    {
+        var parts = new string[values.Length];
+        for (int i = 0; i < values.Length; i++) parts[i] = values[i].ToString("R", CultureInfo.InvariantCulture);
+        SetText(doc, rec, key, string.Join(" ", parts));
+    }
+
+    /// <summary>The first child of a kind whose property key equals value, or ulong.MaxValue.</summary>
+    public static ulong FindChild(AdkDoc* doc, ulong parent, RecKind kind, string key, string value)
+    {
+        foreach (ulong c in Children(doc, parent, kind))
+            if (GetText(doc, c, key) == value) return c;
+        return ulong.MaxValue;
+    }
+
+    /// <summary>The record's name as a native UTF-16 string; the same pointer while the name stands.</summary>
+    public static IntPtr NamePointer(AdkDoc* doc, ulong rec)
+    {
+        Rec r = Drawing(doc).Get(rec);
+        if (r.NamePtr == IntPtr.Zero)
+        {
+            string name;
+            r.Props.TryGetValue("name", out name);
+            r.NamePtr = Marshal.StringToHGlobalUni(name ?? "");
+        }
+        return r.NamePtr;
+    }
+
+    /// <summary>The record whose name pointer this is, or ulong.MaxValue.</summary>
+    public static ulong RecordOfName(AdkDoc* doc, IntPtr name)
+    {
+        foreach (Rec r in Drawing(doc).Recs.Values)
+            if (!r.Deleted && r.NamePtr == name) return r.Id;
+        return ulong.MaxValue;
+    }
+
+    public static object GetTag(AdkDoc* doc, ulong rec) { return Drawing(doc).Get(rec).Tag; }
+    public static void SetTag(AdkDoc* doc, ulong rec, object tag) { Drawing(doc).Get(rec).Tag = tag; Drawing(doc).Modified = true; }
+
+    /// <summary>
+    /// Bounds of the "points" (x y z ...) of a record and its descendants: lo x y z, hi x y z; an
+    /// empty array when there are none.
+    /// </summary>
+    public static double[] Bounds(AdkDoc* doc, ulong rec)
+    {
+        var b = new double[] { double.MaxValue, double.MaxValue, double.MaxValue, double.MinValue, double.MinValue, double.MinValue };
+        bool any = false;
+        var todo = new Stack<ulong>();
+        todo.Push(rec);
+        Drawing d = Drawing(doc);
+        while (todo.Count > 0)
+        {
+            ulong id = todo.Pop();
+            double[] p = GetNumbers(doc, id, "points");
+            for (int i = 0; i + 2 < p.Length; i += 3)
+            {
+                any = true;
+                for (int k = 0; k < 3; k++)
+                {
+                    b[k] = Math.Min(b[k], p[i + k]);
+                    b[k + 3] = Math.Max(b[k + 3], p[i + k]);
+                }
+            }
+            foreach (ulong c in d.Get(id).Children) todo.Push(c);
+        }
+        return any ? b : new double[0];
+    }
+
+    /// <summary>The session's raster tile cache, as a fraction of memory.</summary>
+    public static double RasterCache { get { return s_rasterCache; } set { s_rasterCache = value; } }
+
+    public static void* @new(ulong size) { return (void*)Marshal.AllocHGlobal((IntPtr)(long)size); }
+    public static void delete(void* p, ulong size) { Marshal.FreeHGlobal((IntPtr)p); }
+}
+
+/// <summary>The kernel's global functions, under the names the mixed-mode image gave them.</summary>
+public static unsafe class Module1
+{
+    /// <summary>Gets the raster cache fraction.</summary>
+    public static double dlm() { return AdkNative.RasterCache; }
+
+    /// <summary>Sets the raster cache fraction (0 to 1).</summary>
+    public static void dll(double value)
+    {
+        if (value < 0.0 || value > 1.0) throw new ArgumentOutOfRangeException("value");
+        AdkNative.RasterCache = value;
+    }
+
+    /// <summary>Copies an 8-byte native record.</summary>
+    public static void bzd(void* target, void* source) { *(long*)target = *(long*)source; }
+
+    /// <summary>Destroys an 8-byte native record.</summary>
+    public static void bze(void* record) { *(long*)record = 0; }
+
+    public static void* @new(ulong size) { return AdkNative.@new(size); }
+    public static void delete(void* p, ulong size) { AdkNative.delete(p, size); }
+    public static void delete(void* p) { AdkNative.delete(p, 0); }
+}
+
+namespace MGDS14M5
+{
+    /// <summary>The kernel's file services.</summary>
+    public static class MGDSServices
+    {
+        /// <summary>
+        /// Expands %VARIABLE% parts from the environment; a ", " joins a sub-folder, as in
+        /// "%GDS_ADK_HOME%, Plugin". An unset variable stands for the program's folder.
+        /// </summary>
+        public static string ResolveFilePath(string spec)
+        {
+            string[] parts = spec.Split(new[] { ", " }, StringSplitOptions.None);
+            string path = System.Text.RegularExpressions.Regex.Replace(parts[0], "%([^%]+)%", m =>
+                Environment.GetEnvironmentVariable(m.Groups[1].Value) ?? AppDomain.CurrentDomain.BaseDirectory);
+            for (int i = 1; i < parts.Length; i++) path = Path.Combine(path, parts[i]);
+            return path;
+        }
+    }
+}
+
+/// <summary>The kernel's licence manager. This stand-in has no licences: it always refuses.</summary>
+public static class AdkLicenseManager
+{
+    public static string ValidateLicense(Type type, object instance, System.ComponentModel.LicenseContext context)
+    {
+        throw new System.ComponentModel.LicenseException(type, instance, "No ADK licence is available.");
+    }
+}
+
+/// <summary>The options a licence may cover.</summary>
+public enum AdkLicenseOptions { None = 0, Viewer = 1, Editor = 2 }
