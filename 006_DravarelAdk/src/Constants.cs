@@ -16,6 +16,9 @@ namespace Dravarel.Adk
 		/// </summary>
 		Greyscale,  // uses luminance, so not very faithful, but not all black
 		Monochrome, // uses luminance, simple thresholding, all black
+		// Further names used by 014.
+		Grey = Greyscale,
+		Mono = Monochrome
 	}
 	[Serializable]
 	public enum AxesHandedness : int
@@ -73,6 +76,8 @@ namespace Dravarel.Adk
 		Hittable  = 2,
 		///<summary>Fully editable</summary>
 		Editable  = 3,
+		// Further name used by 003 for highlighted extra data.
+		MARKED = Visible
 	}
 	public enum RasterTransparency : int
 	{
@@ -90,6 +95,8 @@ namespace Dravarel.Adk
 		None  = 0,
 		ReadOnly = 1,
 		Owned = 2,
+		// Used by 003: the layer has been deleted.
+		DELETED = 3
 	}
 
 	public enum MnemonicApplicability : int
@@ -120,6 +127,8 @@ namespace Dravarel.Adk
 		TopLeft       = 6,
 		TopCenter     = 7,
 		TopRight      = 8,
+		// Further name used by 003.
+		Centre = CenterCenter
 	}
 	[
 		Description( "Describes a text format property which can be drawn as a boolean state." ),
@@ -163,6 +172,8 @@ namespace Dravarel.Adk
 		Visible  = 0,
 		Hittable = 1,
 		Editable = 2,
+		// Further name used by 008.
+		AllowEditAccess = Editable
 	}
 
 	[

@@ -80,7 +80,14 @@ namespace Dravarel.Adk
 			Perspective2,
 
 			/// <summary>The <see cref="View"/> is a 3-point perspective view.</summary>
-			Perspective3
+			Perspective3,
+			// Further names used by 003, 007 and 014; CutAway has no other name.
+			PLAN = TwoD,
+			NORMAL = TwoD,
+			PARALLEL = Orthographic,
+			PERSPECTIVE = Perspective3,
+			LayoutZoomIn = PrintLayout,
+			CutAway = 100
 		}
 
 		private ProjectionType m_viewType;
@@ -610,7 +617,10 @@ namespace Dravarel.Adk
 			Shaded = 13,
 
 			/// <summary><i>Shaded with edges</i>: Surfaces of solids are shaded and their edges are displayed.</summary>
-			ShadedWithEdges = 14
+			ShadedWithEdges = 14,
+			// Further names used by 003: VISIBLE | LINES is the hidden-line view.
+			VISIBLE = HiddenLine,
+			LINES = WireLine
 		}
 		
 		/// <summary>Sets the technique to use to display solids in the view.</summary>

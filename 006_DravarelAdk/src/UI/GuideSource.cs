@@ -33,6 +33,12 @@ namespace Dravarel.Adk.UI {
         /// <summary>
         /// The guide is defined by some other mechanism.
         /// </summary>
-        Other
+        Other,
+        // Further names used by 007.
+        Snapper = Real,
+        ProvisionalSegment = User,
+        ParallelSegment = Parallel,
+        ExtendedSegment = Extension,
+        ConstructableAngle = Other
     };
 }

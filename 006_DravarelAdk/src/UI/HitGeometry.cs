@@ -69,6 +69,26 @@ namespace Dravarel.Adk.UI {
         PhotoVertexNumber = 0x4400041D,
         PhotoSegmentNumber = 0x4800041C,
         PhotoSegmentPosition = 0x5800041D,
-        PhotoContentPosition = 0x6000041D
+        PhotoContentPosition = 0x6000041D,
+        // Further names used by 003 (BIM objects and their links) and 007 (snapping, tracing).
+        Obj_valid = Obj,
+        Origin_point = Position,
+        Element = LinePrimitive,
+        Element_valid = Primitive,
+        Element_direction = LineSegmentNumber,
+        Element_x = LineSegmentPosition,
+        Link = unchecked((int)0x80000000),
+        Link_start = Link | Position,
+        ANY_MASK = Position,
+        ALLOWED = 0,
+        ALLOWED_REJECT = ~0,
+        Point = Position,
+        Edge = Primitive,
+        Curve = LinePrimitive,
+        Surface = PhotoPrimitive,
+        RasterUnderlay = RasterPrimitive,
+        OleUnderlay = OlePrimitive,
+        Empty = Free,
+        Whole = Free
     };
 }

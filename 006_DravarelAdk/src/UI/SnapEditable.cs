@@ -10,6 +10,8 @@ namespace Dravarel.Adk.UI {
         Hittable,
 
         /// <summary>Restricts snapping to objects in an editable class</summary>
-        Modifiable
+        Modifiable,
+        // Further name used by 007.
+        Both = Hittable
     };
 }

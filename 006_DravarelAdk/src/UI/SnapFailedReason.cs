@@ -11,6 +11,8 @@ namespace Dravarel.Adk.UI {
         NoSuitableLineEnd = 2,
         NoClosedPrimitive = 3,
         CannotConstructNormal = 4,
-        CannotConstructTangent = 5
+        CannotConstructTangent = 5,
+        // Further name used by 007.
+        NoSnappableClosedPrimitive = NoClosedPrimitive
     }
 }

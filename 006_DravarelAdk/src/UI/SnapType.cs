@@ -26,6 +26,8 @@ namespace Dravarel.Adk.UI {
         /// <summary>
         /// Indicates that the snap point is derived from a tangent.
         /// </summary>
-        Tangent
+        Tangent,
+        // Further name used by 003.
+        Vector = Line
     };
 }

@@ -19,6 +19,9 @@ namespace Dravarel.Adk.UI {
         /// <summary>
         /// The snapper handles the snap.
         /// </summary>
-        SnapperHandled
+        SnapperHandled,
+        // Further names used by 007.
+        None = Forbid,
+        AnySurface = SnapperHandled
     }
 }

@@ -20,6 +20,10 @@ namespace Dravarel.Adk.UI {
         /// <summary>
         /// Multiple snap points can be traced.
         /// </summary>
-        Multiple = 2
+        Multiple = 2,
+        // Further names used by 007.
+        Off = None,
+        UntilDetached = Single,
+        Continuous = Multiple
     }
 }
