@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
+using Dravarel.Adk;
 using Dravarel.Adk.Internal;
 using System.IO;
 using System.Security.Policy;

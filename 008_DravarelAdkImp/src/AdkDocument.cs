@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 using Dravarel.Adk.Internal;
-using Dravarel.Metadata;
 using System.Threading;
 using Adk = Dravarel.Adk;
 using System.Runtime.ExceptionServices;
@@ -189,7 +188,7 @@ namespace Dravarel.AdkImp
     }
 
     [Serializable]
-    public abstract partial class AdkDocument : Adk.Internal.IDocument, Adk.Internal.IDocumentHelper
+    internal abstract partial class AdkDocument : Adk.Internal.IDocument, Adk.Internal.IDocumentHelper
     {
         #region Public Members
         public abstract Adk.ISession Session

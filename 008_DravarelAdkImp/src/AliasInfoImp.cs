@@ -5,7 +5,7 @@ namespace  Dravarel.AdkImp
     /// <summary>
     /// Alias entry named by document, file class and name.
     /// </summary>
-    class AliasInfoImp : Dravarel.Adk.Alias
+    partial class AliasInfoImp : Dravarel.Adk.Alias
     {
         private AdkDocument m_document;
         private AliasTable.FileClass m_aliasType;

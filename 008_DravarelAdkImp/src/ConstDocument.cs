@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// Read-only document: every modifying operation throws InvalidOperationException.
     /// </summary>
     [Serializable]
-    class ConstDocument : AdkDocument
+    partial class ConstDocument : AdkDocument
     {
         private ISession m_session;
         public override ISession Session

@@ -6,7 +6,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Immutable snapshot of a layer file's descriptor; all properties are read-only.
     /// </summary>
-    class LayerDescriptorImp : Dravarel.Adk.LayerDescriptor
+    partial class LayerDescriptorImp : Dravarel.Adk.LayerDescriptor
     {
         private int m_linkNumber;
         private string m_name;

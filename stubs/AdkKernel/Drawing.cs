@@ -96,21 +96,28 @@ namespace AdkKernel
             Modified = true;
         }
 
+        /// <summary>Writes the given records with their descendants; other tops than 0 go under the document record.</summary>
         public void Write(TextWriter w, IEnumerable<ulong> tops)
         {
             w.WriteLine(Magic);
-            foreach (ulong t in tops) WriteRec(w, Get(t));
+            bool root = false;
+            foreach (ulong t in tops)
+            {
+                if (t != 0 && !root) WriteRec(w, Recs[0], 0, false);
+                root = true;
+                WriteRec(w, Get(t), 0, true);
+            }
         }
 
-        void WriteRec(TextWriter w, Rec r)
+        void WriteRec(TextWriter w, Rec r, ulong parent, bool deep)
         {
             var sb = new StringBuilder();
             sb.Append(r.Id.ToString(CultureInfo.InvariantCulture)).Append('\t').Append(r.Kind).Append('\t')
-              .Append(r.Parent.ToString(CultureInfo.InvariantCulture));
+              .Append(parent.ToString(CultureInfo.InvariantCulture));
             foreach (var kv in r.Props)
                 sb.Append('\t').Append(kv.Key).Append('=').Append(Escape(kv.Value));
             w.WriteLine(sb.ToString());
-            foreach (ulong c in r.Children) WriteRec(w, Get(c));
+            if (deep) foreach (ulong c in r.Children) WriteRec(w, Get(c), r.Id, true);
         }
 
         public void Save(string path)

@@ -209,6 +209,20 @@ public static unsafe class AdkNative
         return any ? b : new double[0];
     }
 
+    /// <summary>
+    /// Matches a name against a wildcard pattern: * any characters, ? one character, # one digit;
+    /// case is ignored. A null pattern matches every name.
+    /// </summary>
+    public static bool WildMatch(string pattern, string name)
+    {
+        if (pattern == null) return true;
+        var re = new StringBuilder("^");
+        foreach (char c in pattern)
+            re.Append(c == '*' ? ".*" : c == '?' ? "." : c == '#' ? "[0-9]" : System.Text.RegularExpressions.Regex.Escape(c.ToString()));
+        return System.Text.RegularExpressions.Regex.IsMatch(name ?? "", re.Append('$').ToString(),
+            System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline);
+    }
+
     /// <summary>The session's raster tile cache, as a fraction of memory.</summary>
     public static double RasterCache { get { return s_rasterCache; } set { s_rasterCache = value; } }
 
@@ -271,3 +285,9 @@ public static class AdkLicenseManager
 
 /// <summary>The options a licence may cover.</summary>
 public enum AdkLicenseOptions { None = 0, Viewer = 1, Editor = 2 }
+
+/// <summary>A snap the kernel found: the snapped point and its snap code.</summary>
+public struct SNAP { public double x, y, z; public int code; }
+
+/// <summary>The types of attribute data.</summary>
+public enum AttType { eASCIISTR, eENUM, eDOUBLE, eFLOAT, eINTEGER, eLENGTH, eAREA, eVOLUME, eDATE, eURL, eLINK }

@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 
-namespace o
+namespace Dravarel.AdkImp.Enumerators
 {
     internal class DocumentEnumerator :  IEnumerator<Dravarel.Adk.Document>
     {
