@@ -92,7 +92,7 @@ namespace Dravarel.Adk {
         public Extent Extent { get {
             // An empty polyface yields a default Extent with no points added.
             Extent e = new Extent();
-            foreach (Vertex v in Vertices) e.Add(v.Point);
+            foreach (Vertex v in Vertices) e = e.Add(v.Point);
             return e;
         } }
 
