@@ -7,7 +7,6 @@ namespace Dravarel.MicroGDS.BIM
     using System;
     using System.Linq;
     using Dravarel.Adk;
-    using Dravarel.Adk.PropertyEditors;
     using Dravarel.Adk.UI;
 
     public abstract class SimpleView : IIntelligentView

@@ -149,7 +149,7 @@ namespace Dravarel.MicroGDS.Ifc
         {
             m_axisRepresentation = pri.Polyline;
             // If no depth attribute is present, the extrusion defaults to 2500.
-            m_depth = pri.LenVal("IfcExtrudedAreaSolid#Depth", 2500);
+            m_depth = pri.LenVal("IfcExtrudedAreaSolid#Depth", 2500.0);
             m_linestyle = pri.StrVal("IfcWallStandardCase#MGDSLinestyle");
             m_materialLayerSet = new MaterialLayerSet(pri);
             m_offsetFromReferenceLine = pri.LenVal("IfcMaterialLayerSetUsage#OffsetFromReferenceLine", 0.0);

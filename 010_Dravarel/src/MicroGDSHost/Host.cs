@@ -228,10 +228,13 @@ namespace Dravarel.MicroGDSHost {
 				// Third, have a go at unloading all started AppDomains.
 				foreach (HostedThingy app in new List<HostedThingy>(startedApplications.Values)) {
 					try {
+						// The id is read before Unload because the domain cannot be queried
+						// afterwards.
+						int applicationId = app.domain.Id;
 						AppDomain.Unload(app.domain);
 						// An entry is removed only after its domain unloads, so abandoned domains
 						// stay recorded.
-						startedApplications.Remove(app.domain.Id);
+						startedApplications.Remove(applicationId);
 					}
 					catch (CannotUnloadAppDomainException) {
 						// Thrown by any thread not aborted which is busy running unmanaged code.

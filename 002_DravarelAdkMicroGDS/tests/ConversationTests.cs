@@ -1,0 +1,32 @@
+using System.Threading;
+using Xunit;
+
+namespace Dravarel.Adk.MicroGDS.Tests {
+  public class ConversationTests {
+    // Whether another domain's session (on another thread) could start a conversation now.
+    static bool otherSessionCanConverse() {
+      bool acquired = false;
+      Thread t = new Thread(() => {
+        ConversationController other = new Dravarel.MgdsImp.Session(null).ConversationController;
+        acquired = other.WaitOne(0);
+        if (acquired) {
+          other.ReleaseMutex();
+        }
+      });
+      t.Start();
+      t.Join();
+      return acquired;
+    }
+
+    [Fact]
+    public void AConversationHoldsTheSessionMutexUntilDisposed() {
+      Dravarel.MgdsImp.Session.SetHost();
+      Conversation c = new Conversation(Session.Host);
+      Assert.False(otherSessionCanConverse());
+      c.Dispose();
+      Assert.True(otherSessionCanConverse());
+      // A second Dispose must not release the mutex again.
+      c.Dispose();
+    }
+  }
+}

@@ -1,0 +1,118 @@
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.Threading;
+
+using Dravarel.Adk;
+using Dravarel.Adk.MicroGDS;
+using Document = Dravarel.Adk.MicroGDS.Document;
+
+namespace Dravarel.MgdsImp {
+  /// <summary>
+  /// The concrete MicroGDS session of one AppDomain that MicroGDSHost starts: conversations are
+  /// serialised by the CAD program's session mutex, and the session-global features are those of
+  /// the application session it runs over.
+  /// </summary>
+  public class Session : Dravarel.Adk.MicroGDS.Session, IDocumentOwner {
+    readonly ISession application;
+    readonly Mutex mutex;
+    readonly ConversationController controller;
+    // filename:document mapping of this domain; see IDocumentOwner.updateDocumentList
+    readonly Dictionary<string, Document> documents = new Dictionary<string, Document>(StringComparer.OrdinalIgnoreCase);
+
+    /// <param name="application">the CAD program's session (documents, folders, caches)</param>
+    public Session(ISession application) {
+      this.application = application;
+      // One mutex per CAD process, shared by the sessions of all its domains.
+      this.mutex = new Mutex(false, "MicroGDS session " + Process.GetCurrentProcess().Id);
+      this.controller = new ConversationController(this.mutex.SafeWaitHandle, this);
+    }
+
+    /// <summary>
+    /// Called by MicroGDSHost inside each new AppDomain before anything else runs there.
+    /// </summary>
+    public static void SetHost() {
+      Host = new Session(null);
+    }
+
+    public override string FontFolder {
+      get { return application.FontFolder; }
+      set { application.FontFolder = value; }
+    }
+
+    public override string RendererFileFolder {
+      get { return application.RendererFileFolder; }
+      set { application.RendererFileFolder = value; }
+    }
+
+    public override bool ShowDiagnostics {
+      get { return application.ShowDiagnostics; }
+      set { application.ShowDiagnostics = value; }
+    }
+
+    public override bool CheckFilesOnOpen {
+      get { return application.CheckFilesOnOpen; }
+      set { application.CheckFilesOnOpen = value; }
+    }
+
+    public override DocumentCollection Documents {
+      get { return application.Documents; }
+    }
+
+    public override double RasterCache {
+      get { return application.RasterCache; }
+      set { application.RasterCache = value; }
+    }
+
+    public override ConversationController ConversationController {
+      get { return controller; }
+    }
+
+    /// <summary>
+    /// This domain's document for the CAD program's active document, the one it opened last.
+    /// </summary>
+    public override Document CurrentDocument {
+      get {
+        Dravarel.Adk.Document active = null;
+        foreach (Dravarel.Adk.Document d in application.Documents) {
+          active = d;
+        }
+        if (active == null) {
+          return null;
+        }
+        Document mine;
+        if (!documents.TryGetValue(active.Name, out mine)) {
+          mine = new Document(new MgdsDocument(active));
+          documents.Add(active.Name, mine);
+        }
+        return mine;
+      }
+    }
+
+    // The mutex, held by the controller, is all the CAD program's side of a conversation needs.
+    protected internal override void StartConversation() {
+    }
+
+    protected internal override void CloseConversation() {
+    }
+
+    protected internal override void ReleaseMutex() {
+      mutex.ReleaseMutex();
+    }
+
+    /// <summary>
+    /// Forgets the documents that are no longer open in the application.
+    /// </summary>
+    void IDocumentOwner.updateDocumentList() {
+      foreach (KeyValuePair<string, Document> entry in new List<KeyValuePair<string, Document>>(documents)) {
+        bool open = false;
+        foreach (Dravarel.Adk.Document d in application.Documents) {
+          open |= string.Equals(d.Name, entry.Key, StringComparison.OrdinalIgnoreCase);
+        }
+        if (!open) {
+          documents.Remove(entry.Key);
+        }
+      }
+    }
+  }
+}
