@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// A character style identified by its document and a native name pointer.
     /// </summary>
-    class AdkCharstyle : Dravarel.Adk.Charstyle
+    partial class AdkCharstyle : Dravarel.Adk.Charstyle
     {
         AdkDocument m_document;
         IntPtr m_name;

@@ -126,6 +126,24 @@ namespace Dravarel.AdkImp
                 return AdkNative.ParentOf(l.adkDoc(), rec);
         }
 
+        internal unsafe RecKind KindOf(ulong rec)
+        {
+            using (DocInterlock l = new DocInterlock(this, false, false))
+                return AdkNative.KindOf(l.adkDoc(), rec);
+        }
+
+        internal unsafe object GetTag(ulong rec)
+        {
+            using (DocInterlock l = new DocInterlock(this, false, false))
+                return AdkNative.GetTag(l.adkDoc(), rec);
+        }
+
+        internal unsafe void SetTag(ulong rec, object tag)
+        {
+            using (DocInterlock l = new DocInterlock(this, true, true))
+                AdkNative.SetTag(l.adkDoc(), rec, tag);
+        }
+
         internal unsafe ulong FindChild(ulong parent, RecKind kind, string key, string value)
         {
             using (DocInterlock l = new DocInterlock(this, false, false))
@@ -404,39 +422,44 @@ namespace Dravarel.AdkImp
         public virtual Adk.Charstyle FindCharstyle(string name)
         {
             ulong rec = FindChild(0, RecKind.Charstyle, "name", name);
-            return rec == ulong.MaxValue ? null : new AdkCharstyle(this, rec);
+            return rec == ulong.MaxValue ? null : new AdkCharstyle(this, NamePointer(rec));
         }
 
         public virtual Adk.Lightstyle FindLightstyle(string name)
         {
             ulong rec = FindChild(0, RecKind.Lightstyle, "name", name);
-            return rec == ulong.MaxValue ? null : new AdkLightstyle(this, rec);
+            return rec == ulong.MaxValue ? null : new AdkLightstyle(this, NamePointer(rec));
         }
 
         public virtual Adk.Linestyle FindLinestyle(string name)
         {
             ulong rec = FindChild(0, RecKind.Linestyle, "name", name);
-            return rec == ulong.MaxValue ? null : new AdkLinestyle(this, rec);
+            return rec == ulong.MaxValue ? null : new AdkLinestyle(this, NamePointer(rec));
         }
 
         public virtual Adk.Material FindMaterial(string name)
         {
             ulong rec = FindChild(0, RecKind.Material, "name", name);
-            return rec == ulong.MaxValue ? null : new AdkMaterial(this, rec);
+            return rec == ulong.MaxValue ? null : new AdkMaterial(this, NamePointer(rec));
         }
 
         public virtual Adk.Mnemonic FindMnemonic(Adk.MnemonicApplicability applicability, string name)
         {
             foreach (ulong rec in Children(0, RecKind.Mnemonic))
                 if (GetText(rec, "name") == name && (int)GetNumber(rec, "applies", 0) == (int)applicability)
-                    return new AdkMnemonic(this, rec);
+                    return new AdkMnemonic(this, NamePointer(rec));
             return null;
         }
 
         public virtual Adk.Schema FindSchema(string name)
         {
             ulong rec = FindChild(0, RecKind.Schema, "name", name);
-            return rec == ulong.MaxValue ? null : new AdkSchema(this, rec);
+            return rec == ulong.MaxValue ? null : new AdkSchema(this, NamePointer(rec));
+        }
+
+        public virtual Adk.Obj GetObj(ulong objAddr)
+        {
+            return RecordWrappers.Obj(this, objAddr);
         }
 
         public virtual Adk.Window GetWindow(ulong drgAddr)
@@ -446,12 +469,12 @@ namespace Dravarel.AdkImp
 
         public virtual Adk.Linestyle CreateLinestyle(string name)
         {
-            return new AdkLinestyle(this, newStyle(RecKind.Linestyle, name));
+            return new AdkLinestyle(this, NamePointer(newStyle(RecKind.Linestyle, name)));
         }
 
         public virtual Adk.Charstyle CreateCharstyle(string name)
         {
-            return new AdkCharstyle(this, newStyle(RecKind.Charstyle, name));
+            return new AdkCharstyle(this, NamePointer(newStyle(RecKind.Charstyle, name)));
         }
 
         public virtual Adk.Mnemonic CreateMnemonic(Adk.MnemonicApplicability applicability, string name)
@@ -461,7 +484,7 @@ namespace Dravarel.AdkImp
             ulong rec = NewRecord(0, RecKind.Mnemonic, 0);
             SetText(rec, "name", name);
             SetNumber(rec, "applies", (int)applicability);
-            return new AdkMnemonic(this, rec);
+            return new AdkMnemonic(this, NamePointer(rec));
         }
 
         /// <summary>A new style record; a name already in use is refused.</summary>

@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// A light style identified by its document and a native name pointer.
     /// </summary>
-    class AdkLightstyle : Dravarel.Adk.Lightstyle
+    partial class AdkLightstyle : Dravarel.Adk.Lightstyle
     {
         AdkDocument m_document;
         IntPtr m_name;

@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// A line style identified by its document and a native name pointer.
     /// </summary>
-    class AdkLinestyle : Dravarel.Adk.Linestyle
+    partial class AdkLinestyle : Dravarel.Adk.Linestyle
     {
         AdkDocument m_document;
         IntPtr m_name;

@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// A material identified by its document and a native name pointer.
     /// </summary>
-    class AdkMaterial : Dravarel.Adk.Material
+    partial class AdkMaterial : Dravarel.Adk.Material
     {
         AdkDocument m_document;
         IntPtr m_name;

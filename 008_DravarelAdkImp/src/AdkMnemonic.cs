@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// A mnemonic identified by its document and a native name pointer.
     /// </summary>
-    class AdkMnemonic : Dravarel.Adk.Mnemonic
+    partial class AdkMnemonic : Dravarel.Adk.Mnemonic
     {
         AdkDocument m_document;
         IntPtr m_name;

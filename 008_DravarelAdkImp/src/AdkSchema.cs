@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// A schema identified by its document and a native name pointer.
     /// </summary>
-    class AdkSchema : Dravarel.Adk.Schema
+    partial class AdkSchema : Dravarel.Adk.Schema
     {
         AdkDocument m_document;
         IntPtr m_name;

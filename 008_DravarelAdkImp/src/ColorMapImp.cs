@@ -3,7 +3,7 @@ namespace  Dravarel.AdkImp
     /// <summary>
     /// Keeps the document it was built for.
     /// </summary>
-    class ColorMapImp : Dravarel.Adk.ColorMap
+    partial class ColorMapImp : Dravarel.Adk.ColorMap
     {
         private AdkDocument m_doc;
         public ColorMapImp (AdkDocument doc)

@@ -6,7 +6,7 @@ namespace Dravarel.AdkImp
 	/// <summary>
 	/// Layer stays null until m_layer is set.
 	/// </summary>
-	internal sealed class LayerEnumerator : Dravarel.Adk.Internal.LayerEnumerator
+	internal sealed partial class LayerEnumerator : Dravarel.Adk.Internal.LayerEnumerator
 	{
         private AdkDocument m_document;			// the Document
         private AdkLayer m_layer;           // the Layer

@@ -10,7 +10,7 @@ namespace Dravarel.AdkImp
 	/// Walks objects with native enumerator and filter state that this class allocates and must
 	/// free.
 	/// </summary>
-	internal sealed unsafe class OVEnumerator : Dravarel.Adk.Internal.OVEnumerator, IDisposable
+	internal sealed unsafe partial class OVEnumerator : Dravarel.Adk.Internal.OVEnumerator, IDisposable
 	{
 		AdkDocument m_document;
 		RequiredAccessibility m_accessibility;

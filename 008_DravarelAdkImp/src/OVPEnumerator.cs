@@ -9,7 +9,7 @@ namespace Dravarel.AdkImp
 	/// <summary>
 	/// Same native cleanup as OVEnumerator, yielding primitives instead of objects.
 	/// </summary>
-	internal sealed unsafe class OVPEnumerator : Dravarel.Adk.Internal.OVPEnumerator, IDisposable
+	internal sealed unsafe partial class OVPEnumerator : Dravarel.Adk.Internal.OVPEnumerator, IDisposable
 	{
 		AdkDocument m_document;
 		RequiredAccessibility m_accessibility;

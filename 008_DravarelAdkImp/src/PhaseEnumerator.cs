@@ -5,7 +5,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Phase stays null until m_phase is set.
     /// </summary>
-    internal sealed class PhaseEnumerator : Dravarel.Adk.Internal.PhaseEnumerator
+    internal sealed partial class PhaseEnumerator : Dravarel.Adk.Internal.PhaseEnumerator
     {
 		AdkWindow m_window;							// the Window
 		Phase m_phase;							// the Current Phase

@@ -5,7 +5,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// SavedView stays null until m_savedView is set.
     /// </summary>
-    internal sealed class SavedViewEnumerator : Dravarel.Adk.Internal.SavedViewEnumerator
+    internal sealed partial class SavedViewEnumerator : Dravarel.Adk.Internal.SavedViewEnumerator
     {
 		AdkWindow m_window;							// the Window
 		SavedView m_savedView;					// the Current SavedView

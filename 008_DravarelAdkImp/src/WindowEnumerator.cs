@@ -5,7 +5,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Holds the document and the current window; Window stays null until m_window is set.
     /// </summary>
-    internal sealed class WindowEnumerator : Dravarel.Adk.Internal.WindowEnumerator
+    internal sealed partial class WindowEnumerator : Dravarel.Adk.Internal.WindowEnumerator
     {
         private AdkDocument m_document;				// the Document
         private AdkWindow m_window;					// the Current Window

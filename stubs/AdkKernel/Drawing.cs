@@ -13,7 +13,7 @@ using System.Text;
 
 namespace AdkKernel
 {
-    public enum RecKind { Document, Window, Layer, Phase, SavedView, Obj, Primitive, Attribute, Linestyle, Charstyle, Lightstyle, Material, Mnemonic, Schema, Alias, Color }
+    public enum RecKind { Document, Window, Layer, Phase, SavedView, Obj, Primitive, Attribute, Linestyle, Charstyle, Lightstyle, Material, Mnemonic, Schema, Alias, Color, Ocd }
 
     public sealed class Rec
     {

@@ -291,3 +291,85 @@ public struct SNAP { public double x, y, z; public int code; }
 
 /// <summary>The types of attribute data.</summary>
 public enum AttType { eASCIISTR, eENUM, eDOUBLE, eFLOAT, eINTEGER, eLENGTH, eAREA, eVOLUME, eDATE, eURL, eLINK }
+
+/// <summary>An object record, as the kernel's enumerators hand it out (its record id).</summary>
+public struct EquationLayout { }
+
+/// <summary>A primitive record, as the kernel's enumerators hand it out (its record id).</summary>
+public struct AreaLayout { }
+
+/// <summary>The filter of a phase enumeration: the object name pattern (native UTF-16) and the accessibility.</summary>
+public struct SetEditRange { public IntPtr pattern; public int accessibility; }
+
+/// <summary>A phase enumeration: the records found (a native ulong array), their count and the position.</summary>
+public struct OVPEnum { public IntPtr recs; public int count; public int index; }
+
+/// <summary>The kernel's enumeration of the objects and primitives a phase draws.</summary>
+public static unsafe class MGD
+{
+    public static void* @new(ulong size) { return AdkNative.@new(size); }
+    public static void delete(void* p, ulong size) { AdkNative.delete(p, size); }
+
+    public static SetEditRange* initSetEditRange(SetEditRange* range, string wildname, int accessibility)
+    {
+        range->pattern = wildname == null ? IntPtr.Zero : Marshal.StringToHGlobalUni(wildname);
+        range->accessibility = accessibility;
+        return range;
+    }
+
+    public static void destroySetEditRange(SetEditRange* range)
+    {
+        if (range->pattern != IntPtr.Zero) Marshal.FreeHGlobal(range->pattern);
+        range->pattern = IntPtr.Zero;
+    }
+
+    /// <summary>
+    /// Collects, in drawing order, the objects of the layer (under its object classes) whose class
+    /// name matches the filter, or, with primitives set, the primitives of those objects and of the
+    /// objects nested in them.
+    /// </summary>
+    public static OVPEnum* initOVPEnum(OVPEnum* e, AdkDoc* doc, ulong layerRec, SetEditRange* filter, bool primitives)
+    {
+        Drawing d = AdkNative.Drawing(doc);
+        string pattern = filter->pattern == IntPtr.Zero ? null : Marshal.PtrToStringUni(filter->pattern);
+        var found = new List<ulong>();
+        foreach (ulong ocd in AdkNative.Children(doc, layerRec, RecKind.Ocd))
+        {
+            string name;
+            d.Get(ocd).Props.TryGetValue("name", out name);
+            if (!AdkNative.WildMatch(pattern, name)) continue;
+            foreach (ulong obj in AdkNative.Children(doc, ocd, RecKind.Obj))
+                if (primitives) collectPrimitives(doc, obj, found); else found.Add(obj);
+        }
+        e->count = found.Count;
+        e->index = 0;
+        e->recs = Marshal.AllocHGlobal(Math.Max(1, found.Count) * sizeof(ulong));
+        for (int i = 0; i < found.Count; i++) ((ulong*)e->recs)[i] = found[i];
+        return e;
+    }
+
+    static void collectPrimitives(AdkDoc* doc, ulong obj, List<ulong> found)
+    {
+        found.AddRange(AdkNative.Children(doc, obj, RecKind.Primitive));
+        foreach (ulong inner in AdkNative.Children(doc, obj, RecKind.Obj)) collectPrimitives(doc, inner, found);
+        foreach (ulong ocd in AdkNative.Children(doc, obj, RecKind.Ocd))
+            foreach (ulong inner in AdkNative.Children(doc, ocd, RecKind.Obj)) collectPrimitives(doc, inner, found);
+    }
+
+    /// <summary>The next record, or ulong.MaxValue at the end.</summary>
+    public static ulong nextOVPEnum(OVPEnum* e)
+    {
+        return e->index < e->count ? ((ulong*)e->recs)[e->index++] : ulong.MaxValue;
+    }
+
+    public static void destroyOVPEnum(OVPEnum* e)
+    {
+        if (e->recs != IntPtr.Zero) Marshal.FreeHGlobal(e->recs);
+        e->recs = IntPtr.Zero;
+    }
+
+    /// <summary>This kernel does not expand instances, so no record is a proxy of an instanced one.</summary>
+    public static bool isObjProxy(EquationLayout* rec) { return false; }
+
+    public static bool isPrimitiveProxy(AreaLayout* rec) { return false; }
+}
