@@ -48,7 +48,7 @@ namespace Dravarel.AdkImp
             using (DocInterlock l = new DocInterlock(this, false, false))
                 path = AdkNative.PathOf(l.adkDoc());
             if (path == null)
-                throw new InvalidOperationException(SaveAsString);
+                throw new InvalidOperationException("the document has no file yet: save it with SaveAs");
             SaveAs(path);
         }
 
