@@ -951,7 +951,9 @@ NEXTROW:
 
     Private Sub TileType_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TileType.SelectedIndexChanged
         ' A preset writes its sizes, renames the object and redraws. The free entry leaves the
-        ' typed sizes as they are.
+        ' typed sizes as they are. Mono's list raises this with no entry while ChangeTileType
+        ' empties it (Windows does not); there is nothing to show then.
+        If TileType.SelectedIndex < 0 Then Exit Sub
         ChangeTileSize()
         SetObjectName()
         Sample.Refresh()
