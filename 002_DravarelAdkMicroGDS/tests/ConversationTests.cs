@@ -7,7 +7,8 @@ namespace Dravarel.Adk.MicroGDS.Tests {
     static bool otherSessionCanConverse() {
       bool acquired = false;
       Thread t = new Thread(() => {
-        ConversationController other = new Dravarel.MgdsImp.Session(null).ConversationController;
+        Dravarel.MgdsImp.Session.SetHost();
+        ConversationController other = Session.Host.ConversationController;
         acquired = other.WaitOne(0);
         if (acquired) {
           other.ReleaseMutex();

@@ -1,10 +1,13 @@
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
+using System.IO;
 using System.Threading;
 
 using Dravarel.Adk;
+using Dravarel.Adk.Internal;
 using Dravarel.Adk.MicroGDS;
+using Dravarel.Adk.UI;
 using Document = Dravarel.Adk.MicroGDS.Document;
 
 namespace Dravarel.MgdsImp {
@@ -13,15 +16,15 @@ namespace Dravarel.MgdsImp {
   /// serialised by the CAD program's session mutex, and the session-global features are those of
   /// the application session it runs over.
   /// </summary>
-  public class Session : Dravarel.Adk.MicroGDS.Session, IDocumentOwner {
-    readonly ISession application;
+  public class Session : Dravarel.Adk.MicroGDS.Session, ISessionHelper, IDocumentOwner {
+    readonly ISessionHelper application;
     readonly Mutex mutex;
     readonly ConversationController controller;
     // filename:document mapping of this domain; see IDocumentOwner.updateDocumentList
     readonly Dictionary<string, Document> documents = new Dictionary<string, Document>(StringComparer.OrdinalIgnoreCase);
 
     /// <param name="application">the CAD program's session (documents, folders, caches)</param>
-    public Session(ISession application) {
+    internal Session(ISessionHelper application) {
       this.application = application;
       // One mutex per CAD process, shared by the sessions of all its domains.
       this.mutex = new Mutex(false, "MicroGDS session " + Process.GetCurrentProcess().Id);
@@ -99,6 +102,17 @@ namespace Dravarel.MgdsImp {
     protected internal override void ReleaseMutex() {
       mutex.ReleaseMutex();
     }
+
+    // Documents are opened and created by the application, as are ADK applications' own documents.
+    IGlobals ISessionHelper.GlobalsImp => application.GlobalsImp;
+    Dravarel.Adk.Document ISessionHelper.OpenDocument(string pathname, RequiredFileState requiredState) => application.OpenDocument(pathname, requiredState);
+    Dravarel.Adk.Document ISessionHelper.CreateDocument(string name, Stream stream, string basePathOrUri) => application.CreateDocument(name, stream, basePathOrUri);
+    Dravarel.Adk.Document ISessionHelper.CreateDocument(string name) => application.CreateDocument(name);
+    Dravarel.Adk.Internal.IDocumentHelper ISessionHelper.FindDocument(IntPtr nativeDocument) => application.FindDocument(nativeDocument);
+    Dravarel.Adk.Internal.IDocumentHelper ISessionHelper.TempDocument(IntPtr nativeDocument) => application.TempDocument(nativeDocument);
+    IViewer ISessionHelper.FindViewer(IntPtr viewerId) => application.FindViewer(viewerId);
+    void ISessionHelper.StartLightConversation() => application.StartLightConversation();
+    void ISessionHelper.CloseLightConversation() => application.CloseLightConversation();
 
     /// <summary>
     /// Forgets the documents that are no longer open in the application.
