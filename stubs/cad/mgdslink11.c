@@ -112,6 +112,7 @@ static Layer *load_project_layer(int link)
     Layer *src = p ? dwg_layer(p, link) : NULL, *l = NULL;
     if (src) {
         l = dwg_add_layer(D, link, src->name);
+        l->temp = 1;   /* the project keeps it: not written back with the session's drawing */
         for (int i = 0; i < src->atts.n; i++) att_set(&l->atts, src->atts.a[i].key, src->atts.a[i].val);
         for (int i = 0; i < src->no; i++) obj_copy(lay_add_obj(l, src->objs[i].link, src->objs[i].name), &src->objs[i]);
         for (int i = 0; i < p->ns; i++)
@@ -207,6 +208,15 @@ int CadCreateLayerW(const wch *name, const wch *alias)
     dwg_add_layer(D, link, u8(name));
     add_phase(link, 1, u8(name));
     return 1;
+}
+
+int CadCreateTempLayerW(const wch *name)
+{
+    CONV(0)
+    Layer *l = dwg_add_layer(D, max_link(D) + 1, u8(name));
+    l->temp = 1;
+    cur_lay = l->link; cur_obj = 0; cur_prim = -1;
+    return cur_lay;
 }
 
 int CadCreateLinkedLayer(int link, int colour)
@@ -379,7 +389,15 @@ static int phase_opt(wch *b, int max, const char *key, const char *fn)
 int CadGetCurPhaseNameWF(wch *b, int max) { NEED(PH(), "phase", 0) return put16(b, max, PH()->name); }
 int CadGetCurPhaseLStyleWF(wch *b, int max) { return phase_opt(b, max, "lstyle", __func__); }
 int CadGetCurPhaseCStyleWF(wch *b, int max) { return phase_opt(b, max, "cstyle", __func__); }
-int CadGetCurPhaseIncWF(wch *b, int max) { return phase_opt(b, max, "inc", __func__); }
+int CadGetCurPhaseIncWF(wch *b, int max)   /* one wildcard a line, CR LF between lines */
+{
+    if (!conv || !PH()) return fail(E_NODOC, "%s: no current phase", __func__);
+    const char *v = att_get(&PH()->opts, "inc");
+    char buf[8192], *o = buf;
+    for (; v && *v && o < buf + sizeof buf - 3; v++) { if (*v == '\n') *o++ = '\r'; *o++ = *v; }
+    *o = 0;
+    return put16(b, max, buf);
+}
 int CadGetCurPhaseColour(void) { NEED(PH(), "phase", -1) return PH()->colour; }
 int CadGetCurPhaseLink(void) { NEED(PH(), "phase", -1) return PH()->link; }
 int CadGetCurPhaseStatus(void) { NEED(PH(), "phase", 0) return PH()->status; }
@@ -460,6 +478,16 @@ int CadExportViewW(const wch *file, const wch *options)
     NEED(W(), "window", 0)
     char *path = u8(file);
     return dwg_save(D, path, cur_w + 1) ? 1 : fail(E_NOTFOUND, "CadExportViewW: can't write %s", path);
+}
+
+/* the eye above the middle of the zoom area, looking down at it */
+int CadGetCurProjectionLOS(Vec *eye, Vec *look)
+{
+    NEED(W(), "window", 0)
+    double *z = W()->zoom;
+    *look = local((Vec){ (z[0] + z[2]) / 2, (z[1] + z[3]) / 2, 0 });
+    *eye = local((Vec){ (z[0] + z[2]) / 2, (z[1] + z[3]) / 2, fmax(z[2] - z[0], z[1] - z[3]) });
+    return 1;
 }
 
 /* ---- axes and units ---- */
@@ -599,6 +627,12 @@ int CadExtSplatObjectW(const wch *file, int llink, int olink)
 }
 
 /* ---- toolbar, undo, echo ---- */
+static const wch *u16(const char *s)
+{
+    static wch buf[64];
+    put16(buf, 64, s);
+    return buf;
+}
 static TBItem *tbar(const wch *tb, const wch *tag)
 {
     char *t = u8(tb), *g = u8(tag);
@@ -606,6 +640,15 @@ static TBItem *tbar(const wch *tb, const wch *tag)
     D->tb = grow(D->tb, D->nt, sizeof(TBItem));
     D->tb[D->nt] = (TBItem){ xstrdup(t), xstrdup(g), xstrdup(""), 1, -1 };
     return &D->tb[D->nt++];
+}
+int CadTBarCustomCreateW(const wch *tb, int dock, const wch *beside, int x, int y) { CONV(0) tbar(tb, u16("(toolbar)")); return 1; }
+int CadTBarVisibleW(const wch *tb, int visible) { CONV(0) tbar(tb, u16("(toolbar)"))->enabled = visible; return 1; }
+int CadTBarInsertControlW(const wch *tb, int before, const wch *tag, int type, int w, int h, const wch *contents,
+                          int zero, int event, const wch *tip, int data)
+{
+    CONV(0)
+    setstr(&tbar(tb, tag)->text, u8(contents));
+    return 1;
 }
 int CadTBarEnableItemW(const wch *tb, const wch *tag, int en) { CONV(0) tbar(tb, tag)->enabled = en; return 1; }
 int CadTBarSetItemTextW(const wch *tb, const wch *tag, const wch *text) { CONV(0) setstr(&tbar(tb, tag)->text, u8(text)); return 1; }

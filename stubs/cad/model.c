@@ -349,7 +349,7 @@ int dwg_save(Drawing *d, const char *path, int onlyWnd)
         int shown = !onlyWnd;
         for (int j = 0; onlyWnd && j < d->wnd[onlyWnd - 1].nph; j++)
             if (d->wnd[onlyWnd - 1].ph[j].link == d->lay[i].link && d->wnd[onlyWnd - 1].ph[j].status != 4) shown = 1;
-        if (shown) save_layer(f, &d->lay[i]);
+        if (shown && !(d->lay[i].temp && !onlyWnd)) save_layer(f, &d->lay[i]);
     }
     fclose(f);
     return 1;

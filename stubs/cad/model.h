@@ -13,7 +13,7 @@ typedef struct { int n; Att *a; } Atts;
 typedef struct { Vec p; double bulge; } Pt;
 typedef struct { char *style; int n; Pt *p; } Prim;
 typedef struct { int link; char *name; Atts atts; int np; Prim *prims; } Obj;
-typedef struct { int link; char *name; int owned; Atts atts; int no; Obj *objs; } Layer;
+typedef struct { int link; char *name; int owned, temp; Atts atts; int no; Obj *objs; } Layer;
 typedef struct { int num, link, status, colour; char *name; Atts opts; } Phase;
 typedef struct { int handle, dim, dp; char *name, *units; Vec org, ang; double scale, zoom[4];
                  int nph; Phase *ph; } Wnd;
