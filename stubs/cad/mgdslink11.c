@@ -152,12 +152,17 @@ int CadConvStartEx(int session, int refCount, int timeout)
 {
     const char *path = getenv("CADSTUB_DRAWING");
     if (!path || (session && session != getpid())) return fail(E_NOTFOUND, "CadConvStartEx: no session %d is running", session);
+    if (D && !conv && strcmp(D->path, path)) {   /* another drawing named: the session opens it */
+        dwg_free(D);
+        D = NULL; nsel = 0; cur_lay = 0;
+    }
     if (!D) {
         D = dwg_load(path);
         if (!D) { D = calloc(1, sizeof *D); D->path = xstrdup(path); }
         for (int i = 0; i < D->nw; i++) D->wnd[i].handle = next_handle++;
-        for (int i = 0; i < D->ns && !set_ls; i++) if (D->st[i].kind == 1) set_ls = xstrdup(D->st[i].name);
-        for (int i = 0; i < D->ns && !set_cs; i++) if (D->st[i].kind == 2) set_cs = xstrdup(D->st[i].name);
+        setstr(&set_ls, ""); setstr(&set_cs, "");
+        for (int i = D->ns - 1; i >= 0; i--)   /* the first line and char styles are the set ones */
+            if (D->st[i].kind < 3) setstr(D->st[i].kind == 1 ? &set_ls : &set_cs, D->st[i].name);
         set_window(D->nw ? 0 : -1);
     }
     conv++;
@@ -559,8 +564,9 @@ int CadGetXMLCurProjectionWF(wch *b, int max)
 }
 
 /* ---- selection ---- */
-int CadSelectObject(void) { CONV(0) sel_mode = 1; return 1; }
-int CadSelectPrim(void) { CONV(0) sel_mode = 0; return 1; }
+/* a change of selection mode deselects all */
+int CadSelectObject(void) { CONV(0) if (sel_mode != 1) nsel = 0; sel_mode = 1; return 1; }
+int CadSelectPrim(void) { CONV(0) if (sel_mode != 0) nsel = 0; sel_mode = 0; return 1; }
 int CadGetSelectMode(void) { CONV(-1) return sel_mode; }
 int CadDeselectAll(void) { CONV(0) nsel = 0; return 1; }
 int CadSelectAdd(void)
@@ -682,7 +688,12 @@ int CadGetArgWF(Vec *pos, wch *snap, int max, const wch *prompt, int snapType)
     const char *path = getenv("CADSTUB_PICKS");
     char line[512], word[32] = "quit";
     Vec v = { 0, 0, 0 };
-    if (!picks && path) picks = xfopen(path, "r");
+    static char *picks_path;
+    if (path && (!picks_path || strcmp(path, picks_path))) {   /* another picks file: read from its start */
+        if (picks) fclose(picks);
+        picks = xfopen(path, "r");
+        setstr(&picks_path, path);
+    }
     while (picks && fgets(line, sizeof line, picks))
         if (sscanf(line, "%31s %lf %lf %lf", word, &v.x, &v.y, &v.z) >= 1 && word[0] != '#') break;
         else strcpy(word, "quit");
