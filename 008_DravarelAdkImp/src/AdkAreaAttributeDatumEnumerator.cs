@@ -8,7 +8,7 @@ namespace Dravarel.AdkImp
 	/// <summary>
 	/// Description for AreaAttributeDatumEnumerator.
 	/// </summary>
-	internal sealed class AdkAreaAttributeDatumEnumerator : IEnumerator
+	internal sealed partial class AdkAreaAttributeDatumEnumerator : IEnumerator
 	{
 		private AdkDocument m_document;
 

@@ -5,7 +5,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Holds a date attribute datum with a before-start index of -1.
     /// </summary>
-    sealed class AdkDateAttributeDatumEnumerator : System.Collections.IEnumerator
+    sealed partial class AdkDateAttributeDatumEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkDateAttributeDatum m_datum;

@@ -5,7 +5,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Holds a double attribute datum with a before-start index of -1.
     /// </summary>
-    sealed class AdkDoubleAttributeDatumEnumerator : System.Collections.IEnumerator
+    sealed partial class AdkDoubleAttributeDatumEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkDoubleAttributeDatum m_datum;

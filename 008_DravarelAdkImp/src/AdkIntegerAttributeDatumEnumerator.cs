@@ -5,7 +5,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Holds an integer attribute datum with a before-start index of -1.
     /// </summary>
-    sealed class AdkIntegerAttributeDatumEnumerator : System.Collections.IEnumerator
+    sealed partial class AdkIntegerAttributeDatumEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkIntegerAttributeDatum m_datum;

@@ -5,7 +5,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Holds a length attribute datum with a before-start index of -1.
     /// </summary>
-    sealed class AdkLengthAttributeDatumEnumerator : System.Collections.IEnumerator
+    sealed partial class AdkLengthAttributeDatumEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkLengthAttributeDatum m_datum;

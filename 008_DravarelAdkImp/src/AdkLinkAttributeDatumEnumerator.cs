@@ -5,7 +5,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Holds a link attribute datum with a before-start index of -1.
     /// </summary>
-    sealed class AdkLinkAttributeDatumEnumerator : System.Collections.IEnumerator
+    sealed partial class AdkLinkAttributeDatumEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkLinkAttributeDatum m_datum;

@@ -41,6 +41,10 @@ namespace Dravarel.AdkImp
 		/// </summary>
 		public override Hit this[int index]
 		{
+			get
+			{
+				return get(index);
+			}
 			set
 			{
 				throw new NotSupportedException("Attribute is read-only");

@@ -6,7 +6,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Walks the positions of a free link attribute datum from -1 up to Count.
     /// </summary>
-    sealed class AdkLinkAttributeDatumFreeEnumerator : System.Collections.IEnumerator
+    sealed partial class AdkLinkAttributeDatumFreeEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkLinkAttributeDatumFree m_datum;

@@ -35,8 +35,12 @@ namespace Dravarel.AdkImp
 		/// Only the setter is overridden here, and it refuses writes; reads come from the base
 		/// class.
 		/// </summary>
-		public override string this[int index]
+		public override unsafe string this[int index]
 		{
+			get
+			{
+				return Module1.bpt(m_attp, index);
+			}
 			set
 			{
 				throw new NotSupportedException("Attribute is read-only");

@@ -19,7 +19,7 @@ public struct ConstMGDSDocument { public IntPtr drawing; }
 /// <summary>The native application.</summary>
 public struct AdkApp { public double rasterCache; }
 
-public static unsafe class AdkNative
+public static unsafe partial class AdkNative
 {
     static double s_rasterCache = 0.25;
 
@@ -223,6 +223,77 @@ public static unsafe class AdkNative
             System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline);
     }
 
+    /// <summary>A list of texts: the count under key, each text under key.index.</summary>
+    public static string[] GetTexts(AdkDoc* doc, ulong rec, string key)
+    {
+        var texts = new string[(int)GetNumber(doc, rec, key, 0)];
+        for (int i = 0; i < texts.Length; i++) texts[i] = GetText(doc, rec, key + "." + i) ?? "";
+        return texts;
+    }
+
+    public static void SetTexts(AdkDoc* doc, ulong rec, string key, string[] texts)
+    {
+        int old = (int)GetNumber(doc, rec, key, 0);
+        for (int i = texts.Length; i < old; i++) SetText(doc, rec, key + "." + i, null);
+        for (int i = 0; i < texts.Length; i++) SetText(doc, rec, key + "." + i, texts[i] ?? "");
+        SetNumber(doc, rec, key, texts.Length);
+    }
+
+    /// <summary>
+    /// A native copy of an attribute record (type, mnemonic, values or texts), freed with
+    /// FreeAttribute. A link value takes LinkWidth numbers.
+    /// </summary>
+    public static KRAttribute* AttributeSnapshot(AdkDoc* doc, ulong rec)
+    {
+        var a = (KRAttribute*)Marshal.AllocHGlobal(sizeof(KRAttribute));
+        *a = default(KRAttribute);
+        a->type = (AttType)(int)GetNumber(doc, rec, "type", 0);
+        a->mnemonic = Marshal.StringToHGlobalUni(GetText(doc, rec, "mnemonic") ?? "");
+        double[] values = GetNumbers(doc, rec, "values");
+        string[] texts = GetTexts(doc, rec, "texts");
+        a->element = (double*)Marshal.AllocHGlobal(Math.Max(1, values.Length) * sizeof(double));
+        for (int i = 0; i < values.Length; i++) a->element[i] = values[i];
+        a->texts = (IntPtr*)Marshal.AllocHGlobal(Math.Max(1, texts.Length) * IntPtr.Size);
+        for (int i = 0; i < texts.Length; i++) a->texts[i] = Marshal.StringToHGlobalUni(texts[i]);
+        a->count = (ulong)(a->type == AttType.eASCIISTR || a->type == AttType.eURL ? texts.Length
+            : a->type == AttType.eLINK ? values.Length / KRAttribute.LinkWidth : values.Length);
+        a->allocSize = (ulong)(sizeof(KRAttribute) + values.Length * sizeof(double) + texts.Length * IntPtr.Size);
+        a->hdr.numVal = a->count;
+        a->hdr.alloc = a->allocSize;
+        a->parm.u.pn = a->element;
+        return a;
+    }
+
+    public static void FreeAttribute(KRAttribute* a)
+    {
+        if (a == null) return;
+        for (ulong i = 0; (a->type == AttType.eASCIISTR || a->type == AttType.eURL) && i < a->count; i++)
+            Marshal.FreeHGlobal(a->texts[i]);
+        Marshal.FreeHGlobal((IntPtr)a->texts);
+        Marshal.FreeHGlobal((IntPtr)a->element);
+        Marshal.FreeHGlobal(a->mnemonic);
+        Marshal.FreeHGlobal((IntPtr)a);
+    }
+
+    /// <summary>The index-th value of a numeric attribute; an index out of range throws.</summary>
+    public static double GetDoubleDatum_attp(KRAttribute* a, ulong index)
+    {
+        if (index >= a->count) throw new ArgumentOutOfRangeException("index");
+        return a->element[index];
+    }
+
+    public static int GetIntegerDatum_attp(KRAttribute* a, ulong index) { return (int)GetDoubleDatum_attp(a, index); }
+
+    /// <summary>A date from its day count since 17 November 1858; NaN is no date.</summary>
+    public static DateTime? getNullableDateTime(double days)
+    {
+        if (double.IsNaN(days)) return null;
+        return new DateTime(1858, 11, 17).AddDays(days);
+    }
+
+    /// <summary>This kernel does not expand instances, so no object record is a proxy.</summary>
+    public static bool IsProxy(EquationLayout* rec) { return false; }
+
     /// <summary>The session's raster tile cache, as a fraction of memory.</summary>
     public static double RasterCache { get { return s_rasterCache; } set { s_rasterCache = value; } }
 
@@ -231,7 +302,7 @@ public static unsafe class AdkNative
 }
 
 /// <summary>The kernel's global functions, under the names the mixed-mode image gave them.</summary>
-public static unsafe class Module1
+public static unsafe partial class Module1
 {
     /// <summary>Gets the raster cache fraction.</summary>
     public static double dlm() { return AdkNative.RasterCache; }
@@ -242,6 +313,61 @@ public static unsafe class Module1
         if (value < 0.0 || value > 1.0) throw new ArgumentOutOfRangeException("value");
         AdkNative.RasterCache = value;
     }
+
+    /// <summary>The attribute's type.</summary>
+    public static AttType cqg(KRAttribute* a) { return a->type; }
+
+    /// <summary>The attribute's native size.</summary>
+    public static ulong cdo(KRAttribute* a) { return a->allocSize; }
+
+    /// <summary>The number of texts.</summary>
+    public static int bps(KRAttribute* a) { return (int)a->count; }
+
+    /// <summary>The index-th text.</summary>
+    public static string bpt(KRAttribute* a, int index)
+    {
+        if (index < 0 || (ulong)index >= a->count) throw new ArgumentOutOfRangeException("index");
+        return Marshal.PtrToStringUni(a->texts[index]);
+    }
+
+    /// <summary>Whether a text is among the texts.</summary>
+    public static bool bpv(KRAttribute* a, string value) { return bpx(a, value) >= 0; }
+
+    /// <summary>Copies the texts into an array from position index.</summary>
+    public static void bpw(KRAttribute* a, Array array, int index)
+    {
+        for (int i = 0; i < (int)a->count; i++) array.SetValue(bpt(a, i), index + i);
+    }
+
+    /// <summary>The position of a text, or -1.</summary>
+    public static int bpx(KRAttribute* a, string value)
+    {
+        for (int i = 0; i < (int)a->count; i++) if (bpt(a, i) == value) return i;
+        return -1;
+    }
+
+    /// <summary>The texts as one, a line each.</summary>
+    public static string bpu(KRAttribute* a)
+    {
+        var lines = new string[(int)a->count];
+        for (int i = 0; i < lines.Length; i++) lines[i] = bpt(a, i);
+        return string.Join("\n", lines);
+    }
+
+    /// <summary>The number of values.</summary>
+    public static ulong cdm(KRAttribute* a) { return a->count; }
+
+    /// <summary>A count or position as an int; one that does not fit throws.</summary>
+    public static int bwn(ulong value) { return checked((int)value); }
+
+    /// <summary>The index-th enumeration value.</summary>
+    public static int duj(KRAttribute* a, ulong index) { return AdkNative.GetIntegerDatum_attp(a, index); }
+
+    /// <summary>The index-th integer value.</summary>
+    public static int cqy(KRAttribute* a, ulong index) { return AdkNative.GetIntegerDatum_attp(a, index); }
+
+    /// <summary>The index-th stored double value.</summary>
+    public static double cdp(KRAttribute* a, ulong index) { return AdkNative.GetDoubleDatum_attp(a, index); }
 
     /// <summary>Copies an 8-byte native record.</summary>
     public static void bzd(void* target, void* source) { *(long*)target = *(long*)source; }
@@ -372,4 +498,29 @@ public static unsafe class MGD
     public static bool isObjProxy(EquationLayout* rec) { return false; }
 
     public static bool isPrimitiveProxy(AreaLayout* rec) { return false; }
+}
+
+public unsafe struct KRAttributeHeader { public ulong numVal; public ulong alloc; }
+public unsafe struct KRAttributeValues { public double* pn; }
+public unsafe struct KRAttributeParm { public KRAttributeValues u; }
+
+/// <summary>A native attribute: its values (element, also hdr/parm) or texts, type and mnemonic.</summary>
+public unsafe struct KRAttribute
+{
+    /// <summary>The numbers a link value takes: geometry, snap type, x, y, z, layer, object and primitive records, index, distance, justification.</summary>
+    public const int LinkWidth = 11;
+    public ulong count;
+    public ulong allocSize;
+    public double* element;
+    public KRAttributeHeader hdr;
+    public KRAttributeParm parm;
+    public AttType type;
+    public IntPtr mnemonic;
+    public IntPtr* texts;
+
+    public double atSingleGet(int index)
+    {
+        if (index < 0 || (ulong)index >= count) throw new ArgumentOutOfRangeException("index");
+        return element[index];
+    }
 }
