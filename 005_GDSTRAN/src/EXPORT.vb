@@ -812,13 +812,13 @@ no_tdf:
 
         'open the selected file and get a list of all aliases
         aliasStore = CF.DBOpen(project_file)
-        windowAlias = CF.QAliasOpen(aliasStore, True, "*", AliasName.anWindow)
+        windowAlias = CF.QAliasOpen(aliasStore, True, "*", Global.Dravarel.MGDS.AliasName.anWindow)
 
         If CF.QAliasHasCurrentRecord(0) Then
             Do
                 CF.QAliasGetName(windowAlias, aliasName)
 
-                CF.DBAliasDeref(aliasStore, aliasName, AliasName.anWindow, expandable, temp_alias)
+                CF.DBAliasDeref(aliasStore, aliasName, Global.Dravarel.MGDS.AliasName.anWindow, expandable, temp_alias)
 
                 AliasForm.DefInstance.alias_list.Items.Add(aliasName)
 
@@ -832,7 +832,7 @@ no_tdf:
         AliasForm.DefInstance.Enabled = True
         AliasForm.DefInstance.ShowDialog()
 
-        CF.DBAliasDeref(aliasStore, aliasName, AliasName.anWindow, expandable, temp_alias)
+        CF.DBAliasDeref(aliasStore, aliasName, Global.Dravarel.MGDS.AliasName.anWindow, expandable, temp_alias)
 
         w_alias_name = aliasName
 
