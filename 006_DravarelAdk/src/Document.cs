@@ -749,6 +749,8 @@ public class Document :
     ///     Determines how a document is opened.  Enum of type RequiredFileState:
     ///     BRIEF, CACHE, GRAPHIC, or NEWCACHE.
     /// </param>
+    public static Document Open(ISession parent, string pathname) => Open(parent, pathname, RequiredFileState.OwnIfPossible);
+
     public static Document Open(ISession parent, string pathname, RequiredFileState requiredState)
     {
         // Open refuses a null session before trying the cast to the helper.
