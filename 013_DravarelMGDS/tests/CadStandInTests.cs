@@ -76,13 +76,15 @@ namespace Dravarel.MGDS.Tests
       using (var conv = Start())
       {
         Cad.CurObject(1, 1);
-        Cad.AttVal("R*Note", "first\nsecond");
         Cad.GetAttVal("R*Note", out string val);
+        Assert.Equal("", val);   // declared, not set
+        Cad.AttVal("R*Note", "first\nsecond");
+        Cad.GetAttVal("R*Note", out val);
         Assert.Equal("first\nsecond", val);
-        var e = Assert.Throws<Cad.CadException>(() => Cad.AttVal("R*Missing", "x"));
+        var e = Assert.Throws<Cad.CadException>(() => Cad.GetAttVal("R*Missing", out val));
         Assert.True(e.ErrorOccurred(AppErrorType.atGeneral, AppError.aeAttNotDef));
         Assert.False(e.ErrorOccurred(AppErrorType.MGDS, AppError.RequiresDocument));
-        Assert.Equal("Cad.AttVal", e.ApiFunction);
+        Assert.Equal("Cad.GetAttVal", e.ApiFunction);
         // a phase past the last one is an answer, not an exception
         Assert.True(Cad.CurPhaseNum(1));
         Assert.False(Cad.CurPhaseNum(2));

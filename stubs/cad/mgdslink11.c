@@ -336,7 +336,6 @@ int CadAttValW(const wch *mnem, const wch *val)
     char *m = u8(mnem);
     Atts *a = att_target(m, "CadAttValW");
     if (!a) return 0;
-    if (!dwg_style(D, 3, m)) return fail(E_ATTNOTDEF, "CadAttValW: attribute %s is not defined", m);
     att_set(a, m, u8(val));
     return 1;
 }
@@ -345,9 +344,9 @@ int CadGetAttValWF(const wch *mnem, wch *b, int max)
     char *m = u8(mnem);
     Atts *a = att_target(m, "CadGetAttValWF");
     if (!a) return 0;
-    const char *v = att_get(a, m);
-    if (!v) return fail(E_ATTNOTDEF, "CadGetAttValWF: attribute %s is not set", m);
-    return put16(b, max, v);
+    const char *v = att_get(a, m);   /* a declared mnemonic without a value reads as "" */
+    if (!v && !dwg_style(D, 3, m)) return fail(E_ATTNOTDEF, "CadGetAttValWF: attribute %s is not defined here", m);
+    return put16(b, max, v ? v : "");
 }
 int CadGetMnemonicsWF(wch *b, int max)
 {
