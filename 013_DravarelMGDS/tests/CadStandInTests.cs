@@ -99,6 +99,7 @@ namespace Dravarel.MGDS.Tests
       using (var conv = Start())
       {
         string snap = "";
+        Cad.CurLayLink(1);   // no current object until the pick
         Assert.Equal(Snapped.Point, Cad.GetArg(out Cad.Vector pos, ref snap, "pick the box", Snap.iELE));
         Assert.Equal(new Cad.Vector(10.5, 5, 0), pos);
         Assert.Equal(1, Cad.GetCurObjLink());
