@@ -190,7 +190,7 @@ namespace Dravarel.Adk.UI
 
 		#region ICommandSettingsProvider Members
 
-		public virtual Dravarel.Adk.UI.Advanced.ICommandSettings GetSettings( Dravarel.Adk.UI.Advanced.ICommandSettings defaults )
+		public virtual Dravarel.Adk.UI.ICommandSettings GetSettings( Dravarel.Adk.UI.ICommandSettings defaults )
 		{
 			// The defaults are compared by reference, so passing an equal but different object
 			// still rebuilds the merged settings.
@@ -211,12 +211,12 @@ namespace Dravarel.Adk.UI
 		/// Hover feedback always comes from the defaults; this step has no setting of its own for
 		/// it.
 		/// </summary>
-		public virtual HoverFeedback GetHoverFeedback( Dravarel.Adk.UI.Advanced.ICommandSettings defaults )
+		public virtual HoverFeedback GetHoverFeedback( Dravarel.Adk.UI.ICommandSettings defaults )
 		{
 			return( defaults.HoverFeedback );
 		}
 
-		public bool GetStandardDoubleClick( Dravarel.Adk.UI.Advanced.ICommandSettings defaults )
+		public bool GetStandardDoubleClick( Dravarel.Adk.UI.ICommandSettings defaults )
 		{
 			return( StandardDoubleClick );
 		}
@@ -225,7 +225,7 @@ namespace Dravarel.Adk.UI
 		/// A TraceFrom set on this step overrides the defaults; only when it is null is the
 		/// defaults' value used.
 		/// </summary>
-		public Dravarel.Adk.Point? GetTraceFrom( Dravarel.Adk.UI.Advanced.ICommandSettings defaults )
+		public Dravarel.Adk.Point? GetTraceFrom( Dravarel.Adk.UI.ICommandSettings defaults )
 		{
 			if( TraceFrom.HasValue )
 			{
@@ -241,7 +241,7 @@ namespace Dravarel.Adk.UI
 		/// Tracing ignores the defaults, so Tracing.Off here wins even if the defaults turn tracing
 		/// on.
 		/// </summary>
-		public Tracing GetTracing( Dravarel.Adk.UI.Advanced.ICommandSettings defaults )
+		public Tracing GetTracing( Dravarel.Adk.UI.ICommandSettings defaults )
 		{
 			return( this.Tracing );
 		}

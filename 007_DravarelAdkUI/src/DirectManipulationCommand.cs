@@ -308,7 +308,7 @@ namespace Dravarel.Adk.UI
 		{
 		}
 
-		public virtual void PreviewDragDrop( Hit from, Dravarel.Adk.Hit to, System.Windows.Forms.DragDropEffects effect, System.Windows.Forms.Keys modifierKeys, IOverlay overlay )
+		public virtual void PreviewDragDrop( Hit from, Dravarel.Adk.UI.Hit to, System.Windows.Forms.DragDropEffects effect, System.Windows.Forms.Keys modifierKeys, IOverlay overlay )
 		{
 		}
 
@@ -317,7 +317,7 @@ namespace Dravarel.Adk.UI
 		/// 
 		/// There is no base implementation.
 		/// </summary>
-		public virtual void DragDrop( Hit from, Dravarel.Adk.Hit to, System.Windows.Forms.DragDropEffects effect, System.Windows.Forms.Keys modifierKeys )
+		public virtual void DragDrop( Hit from, Dravarel.Adk.UI.Hit to, System.Windows.Forms.DragDropEffects effect, System.Windows.Forms.Keys modifierKeys )
 		{
 		}
 
@@ -665,7 +665,7 @@ namespace Dravarel.Adk.UI
 			// startStep
 			// 
 			this.startStep.Cursor = System.Windows.Forms.Cursors.Arrow;
-			this.startStep.HitGeometry = ((Dravarel.Adk.HitGeometry)(1073741855));
+			this.startStep.HitGeometry = ((Dravarel.Adk.UI.HitGeometry)(1073741855));
 			this.startStep.Prompt = "Select";
 			this.startStep.HoverSnap += new SnapEventHandler( this.startStep_HoverSnap );
 			this.startStep.DoubleClick += new Dravarel.Adk.UI.SnapEventHandler( this.startStep_DoubleClick );

@@ -14,7 +14,7 @@ namespace Dravarel.Adk.UI
 	DefaultEvent( "Invalidated" ),
 	]
 	public class OverlaySet
-		: IOverlay, IEnumerable<Overlay>
+		: IOverlay, IEnumerable<Overlay>, IDisposable
 	{
 		#region Initializing
 		//---------------------

@@ -587,6 +587,11 @@ namespace Dravarel.Adk.UI.Controls
 						this.Previous,
 						this.Next
 				});
+			// The buttons hook their toolbar's ButtonClick when their viewer is set, so it is set
+			// again now that they have the toolbar as Parent.
+			this.Lollipop.Viewer = this.innerViewer;
+			this.Shreddie.Viewer = this.innerViewer;
+			this.Expand.Viewer = this.innerViewer;
 			this.decorationButtons.Divider = false;
 			this.decorationButtons.DropDownArrows = true;
 			this.decorationButtons.ImageList = this.DecorImages;

@@ -146,12 +146,12 @@ namespace Dravarel.Adk.UI.Controls
             Point br = v.ToModel(v.BottomRight);
             Point bl = v.ToModel(v.BottomLeft);
             // The first corner is repeated at the end so the outline closes.
-            Polyline p = new Polyline(
+            Polyline p = new Polyline(new double[] {
                 tl.X, tl.Y, tl.Z, 0, 0, 0, 0,
                 tr.X, tr.Y, tr.Z, 0, 0, 0, 0,
                 br.X, br.Y, br.Z, 0, 0, 0, 0,
                 bl.X, bl.Y, bl.Z, 0, 0, 0, 0,
-                tl.X, tl.Y, tl.Z);
+                tl.X, tl.Y, tl.Z });
 
             // A wide translucent white stroke under a thin black one keeps the outline visible on
             // both light and dark drawings.
