@@ -57,3 +57,11 @@ int LoadStringW(void *module, unsigned id, uint16_t **out, int max)
     buf[len] = 0;
     return len;
 }
+
+/* SendMessageA as 007's ZoomTrackBar sends it to its trackbar (TBM_SETSEL, TBM_GETCHANNELRECT):
+ * there is no native trackbar window here, so nothing is done and an asked-for RECT is empty. */
+int SendMessageA(int hwnd, int msg, int wparam, int *lparam)
+{
+    if (msg == 0x041A && lparam) memset(lparam, 0, 4 * sizeof(int));
+    return 0;
+}
