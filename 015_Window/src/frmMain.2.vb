@@ -616,7 +616,7 @@ Partial Friend Class frmMain
             Grid1 = New GridAgent(Me.grid_rensou)
 
             'ADD START 2002/05/31
-            grid_rensou.RowTemplate.Height = 16
+            grid_rensou.RowTemplate.Height = Math.Max(16, grid_rensou.Font.Height + 6) ' rows as high as the font needs (Mono draws no text in a row too low)
 
             ' Column 0 holds the headers and unit columns start at 1. Row 1 is the type and row 2
             ' the width.

@@ -207,6 +207,7 @@ subexit:
 
             Grid1.Row = 2
             Grid1.Text = Trim(WndWidth)
+            TWWid = StrToDbl(WndWidth)
 
             TanWnd.Checked = True
 
@@ -271,7 +272,7 @@ subexit:
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         ' Enter validates at once instead of waiting for focus to leave the box.
         If KeyAscii = 13 Then Houdate_Leave(Houdate, New System.EventArgs())
-        Call MgFuncs.MgCommon.AllowPositiveReal(WndHeight, KeyAscii)
+        Call MgFuncs.MgCommon.AllowPositiveReal(Houdate, KeyAscii)
         eventArgs.KeyChar = Chr(KeyAscii)
         ' A KeyAscii of 0 means the key was rejected, so the keystroke is suppressed.
         If KeyAscii = 0 Then
@@ -332,7 +333,7 @@ subexit:
     Private Sub JambThick_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles JambThick.KeyPress
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         If KeyAscii = 13 Then JambThick_Leave(JambThick, New System.EventArgs())
-        Call MgFuncs.MgCommon.AllowPositiveReal(WndHeight, KeyAscii)
+        Call MgFuncs.MgCommon.AllowPositiveReal(JambThick, KeyAscii)
         eventArgs.KeyChar = Chr(KeyAscii)
         If KeyAscii = 0 Then
             eventArgs.Handled = True
@@ -368,7 +369,7 @@ subexit:
     Private Sub JambDepth_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles JambDepth.KeyPress
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         If KeyAscii = 13 Then JambDepth_Leave(JambDepth, New System.EventArgs())
-        Call MgFuncs.MgCommon.AllowPositiveReal(WndHeight, KeyAscii)
+        Call MgFuncs.MgCommon.AllowPositiveReal(JambDepth, KeyAscii)
         eventArgs.KeyChar = Chr(KeyAscii)
         If KeyAscii = 0 Then
             eventArgs.Handled = True
@@ -516,7 +517,8 @@ subexit:
             Houdate.Text = CStr(nPosition)
         End If
 
-        Call ChangeTotal()
+        ' A single window's width is its own (as in WndWid_Leave); ganged windows are totalled.
+        If nWndCount = 1 Then TWWid = StrToDbl(Grid1.Text) Else Call ChangeTotal()
         Grid1.Col = 1
 
         Call grid_rensou_CellClick(grid_rensou, New System.Windows.Forms.DataGridViewCellEventArgs(-1, -1))

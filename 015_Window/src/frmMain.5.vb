@@ -54,20 +54,20 @@ Partial Friend Class frmMain
 		
         ' The accepted range is 1 to 10; empty text parses to 0 and falls into the second branch.
         If Val(WndNo.Text) > 10 Then
+            ' Restore the last accepted value (before the message: the preview repaints from it),
+            ' return focus, and rerun Enter so the old value is stored again and the text is selected.
+            WndNo.Text = CStr(WndNoOld)
             ifuncAppActivate()
             MessageBox.Show("連窓数は10以下です。", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            ' Restore the last accepted value, return focus, and rerun Enter so the old value is
-            ' stored again and the text is selected.
-            WndNo.Text = CStr(WndNoOld)
 
             WndNo.Focus()
             WndNo_Enter(WndNo, New System.EventArgs())
             Exit Sub
 
         ElseIf Val(WndNo.Text) <= 0 Or WndNo.Text = "" Then
+            WndNo.Text = CStr(WndNoOld)
             ifuncAppActivate()
             MessageBox.Show("入力値が誤っています。", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            WndNo.Text = CStr(WndNoOld)
 
             WndNo.Focus()
             WndNo_Enter(WndNo, New System.EventArgs())
