@@ -344,8 +344,8 @@ int CadGetAttValWF(const wch *mnem, wch *b, int max)
     char *m = u8(mnem);
     Atts *a = att_target(m, "CadGetAttValWF");
     if (!a) return 0;
-    const char *v = att_get(a, m);   /* a declared mnemonic without a value reads as "" */
-    if (!v && !dwg_style(D, 3, m)) return fail(E_ATTNOTDEF, "CadGetAttValWF: attribute %s is not defined here", m);
+    const char *v = att_get(a, m);   /* a declared object mnemonic without a value reads as "" */
+    if (!v && (!dwg_style(D, 3, m) || !strncasecmp(m, "L*", 2))) return fail(E_ATTNOTDEF, "CadGetAttValWF: attribute %s is not defined here", m);
     return put16(b, max, v ? v : "");
 }
 int CadGetMnemonicsWF(wch *b, int max)
