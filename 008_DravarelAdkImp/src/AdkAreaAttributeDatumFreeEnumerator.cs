@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// Enumerates the values of a free area attribute datum, reading each one from the native
     /// record under a document lock.
     /// </summary>
-    sealed class AdkAreaAttributeDatumFreeEnumerator : System.Collections.IEnumerator
+    sealed unsafe class AdkAreaAttributeDatumFreeEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkAreaAttributeDatumFree m_datum;

@@ -4,7 +4,7 @@ using Dravarel.Adk;
 
 namespace Dravarel.AdkImp
 {
-    sealed class AdkDateAttributeDatumFreeEnumerator : System.Collections.IEnumerator
+    sealed unsafe class AdkDateAttributeDatumFreeEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkDateAttributeDatumFree m_datum;

@@ -21,8 +21,11 @@ namespace Dravarel.AdkImp
     /// The document's record half: record 0 of its drawing holds the document's properties, its
     /// windows, layers, styles and aliases hang under it.
     /// </summary>
-    internal abstract partial class AdkDocument
+    internal abstract partial class AdkDocument : IHitSource<Adk.UI.Hit>
     {
+        /// <summary>The hit a native link (numbered as a link attribute value) describes in this document.</summary>
+        public Adk.UI.Hit HitOf(double[] link) { return DatumRecords.Decode(this, link, 0); }
+
         [NonSerialized]
         internal Adk.FileState m_fileState = Adk.FileState.Owned;
 

@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Enumerates the raw double values of a free double attribute datum.
     /// </summary>
-    sealed class AdkDoubleAttributeDatumFreeEnumerator : System.Collections.IEnumerator
+    sealed unsafe class AdkDoubleAttributeDatumFreeEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkDoubleAttributeDatumFree m_datum;

@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Enumerates the integer values of a free integer attribute datum.
     /// </summary>
-    sealed class AdkIntegerAttributeDatumFreeEnumerator : System.Collections.IEnumerator
+    sealed unsafe class AdkIntegerAttributeDatumFreeEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkIntegerAttributeDatumFree m_datum;

@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
     /// <summary>
     /// Enumerates the values of a free length attribute datum, scaled on read.
     /// </summary>
-    sealed class AdkLengthAttributeDatumFreeEnumerator : System.Collections.IEnumerator
+    sealed unsafe class AdkLengthAttributeDatumFreeEnumerator : System.Collections.IEnumerator
     {
         AdkDocument m_document;
         AdkLengthAttributeDatumFree m_datum;

@@ -95,7 +95,7 @@ namespace Dravarel.AdkImp
             Obj obj = v[at + 6] < 0 ? null : RecordWrappers.Obj(document, (ulong)v[at + 6]);
             Primitive prim = v[at + 7] < 0 ? null : RecordWrappers.Primitive(document, (ulong)v[at + 7]);
             return new Hit(document.Document, (HitGeometry)(int)v[at], (SnapType)(int)v[at + 1], new Point(v[at + 2], v[at + 3], v[at + 4]),
-                null, layer, obj, prim, (int)v[at + 8], v[at + 9], (Justification)(int)v[at + 10]);
+                default(Arc), layer, obj, prim, (int)v[at + 8], v[at + 9], (Justification)(int)v[at + 10]);
         }
     }
 

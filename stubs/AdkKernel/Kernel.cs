@@ -314,6 +314,14 @@ public static unsafe partial class Module1
         AdkNative.RasterCache = value;
     }
 
+    /// <summary>The hit a native link describes, made by the document that holds it.</summary>
+    public static T brt<T>(IHitSource<T> document, object interlock, KRLink* link)
+    {
+        var values = new double[KRAttribute.LinkWidth];
+        for (int i = 0; i < values.Length; i++) values[i] = link->values[i];
+        return document.HitOf(values);
+    }
+
     /// <summary>The attribute's type.</summary>
     public static AttType cqg(KRAttribute* a) { return a->type; }
 
@@ -524,3 +532,9 @@ public unsafe struct KRAttribute
         return element[index];
     }
 }
+
+/// <summary>A native link to a place in a drawing, numbered as a link attribute value (KRAttribute.LinkWidth numbers).</summary>
+public unsafe struct KRLink { public fixed double values[KRAttribute.LinkWidth]; }
+
+/// <summary>A document that makes hits from native links.</summary>
+public interface IHitSource<T> { T HitOf(double[] link); }
