@@ -58,6 +58,7 @@ Friend Class Form1
 			Cad.CurLayLink(tempLayLink)
 			Cad.CreateObject(camObjNameOpt, eyePos)
 			tempObjLink = Cad.GetCurObjLink
+			Cad.DeselectAll() 'SaveCamera takes the first selected object as the new camera
 			SaveCamera()
 		Catch ex As ApiException
 			MsgBox(ex.Message, , "Camera")

@@ -22,9 +22,9 @@ Friend Class frmSaveAs
 		Me.cmdCancel.Text = "Cancel"
 		Me.AcceptButton = Me.cmdOK
 		Me.CancelButton = Me.cmdCancel
-		Me.ClientSize = New System.Drawing.Size(260, 79)
 		Me.ControlBox = False
 		Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+		Me.ClientSize = New System.Drawing.Size(260, 79)
 		Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
 		Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Text1, Me.cmdOK, Me.cmdCancel})
 	End Sub
