@@ -81,7 +81,7 @@ namespace Dravarel.AdkImp
 
         public override Dravarel.Adk.CharstyleDefinition Definition
         {
-            get { return (Dravarel.Adk.CharstyleDefinition)m_document.GetTag(rec()) ?? new Dravarel.Adk.CharstyleDefinition(); }
+            get { return (Dravarel.Adk.CharstyleDefinition)m_document.GetTag(rec()); }
             set { m_document.SetTag(rec(), value); }
         }
     }
