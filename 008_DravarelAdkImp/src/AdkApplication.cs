@@ -249,7 +249,7 @@ namespace Dravarel.AdkImp
         {
             get
             {
-                return this.m_globals;
+                return this.m_globals ?? (this.m_globals = new AdkGlobals());
         }
         }
 
@@ -304,7 +304,7 @@ namespace Dravarel.AdkImp
             foreach (object obj in this.m_documents)
             {
                 // GDS object limitations require the cast up front
-                AdkDocument doc = (AdkDocument)obj;
+                AdkDocument doc = (AdkDocument)((Document)obj).Helper;
 
                 // The match is by native document tag, not by reference to the managed object.
                 if (doc.mgdsDocumentTag() == nativeDocument)
