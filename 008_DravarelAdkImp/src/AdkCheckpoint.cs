@@ -7,7 +7,7 @@ namespace Dravarel.AdkImp
 	/// <summary>
 	/// Summary description for AdkCheckpoint.
 	/// </summary>
-	internal unsafe class AdkCheckpoint : Dravarel.Adk.Checkpoint, IDisposable
+	internal unsafe partial class AdkCheckpoint : Dravarel.Adk.Checkpoint, IDisposable
 	{
 		private WeakReference document;
 

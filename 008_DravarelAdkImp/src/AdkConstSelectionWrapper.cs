@@ -6,7 +6,7 @@ using System.Runtime.InteropServices;
 
 namespace Dravarel.AdkImp
 {
-    internal class AdkConstSelectionWrapper : ISelection
+    internal partial class AdkConstSelectionWrapper : Dravarel.Adk.Internal.ISelection
     {
         internal unsafe NativeConstSelection* nativeData;
 

@@ -55,7 +55,7 @@ namespace Dravarel.AdkImp
 // IInstanceHelper
 //===========================================================================
 
-		public override string OcdName { set { throw new InstanceModificationException(); } }
+		public override string OcdName { get { return ObjParts.OcdName(m_document, m_rec); } set { throw new InstanceModificationException(); } }
 
 		/// <summary>
 		/// Always false, so this wrapper never represents a virtual instance.

@@ -4,7 +4,7 @@ using Dravarel.Adk;
 
 namespace Dravarel.AdkImp
 {
-	internal class AdkMutableSelection : AdkConstSelectionWrapper
+	internal partial class AdkMutableSelection : AdkConstSelectionWrapper
 	{
 		protected unsafe override void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
 		{

@@ -6,7 +6,7 @@ namespace Dravarel.AdkImp
 	/// <summary>
 	/// Summary description for ObjEnumerator.
 	/// </summary>
-	internal sealed class ObjEnumerator : ObjEnumHelper
+	internal sealed partial class ObjEnumerator : ObjEnumHelper
 	{
         private ILayerLike m_parent;
 

@@ -6,7 +6,7 @@ namespace Dravarel.AdkImp
 	/// <summary>
 	/// Primitive stays null until m_primitive is set.
 	/// </summary>
-	internal sealed class PrimitiveEnumHelper : Dravarel.Adk.Internal.PrimitiveEnumHelper
+	internal sealed partial class PrimitiveEnumHelper : Dravarel.Adk.Internal.PrimitiveEnumHelper
 	{
 		AdkPlainObj m_plainObj;
 		Primitive m_primitive;

@@ -13,7 +13,7 @@ namespace Dravarel.AdkImp
 		{
             // Wraps a mutable native selection bound to the given viewer window; the caller's
             // pointer must refer to a live native selection.
-            return new Dravarel.Adk.Selection(new Internal.AdkMutableSelection(doc, (Selection*)krSelection.ToPointer(), (WindowHandle*)hwndViewer));
+            return new Dravarel.Adk.Selection(new AdkMutableSelection(doc, AdkNative.ShareSelection((Selection*)krSelection.ToPointer()), (HWND__*)hwndViewer));
 		}
 	}
 }
