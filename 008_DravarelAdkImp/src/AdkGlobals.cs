@@ -28,7 +28,7 @@ namespace Dravarel.AdkImp
 		public Polyface GetPolyface(IEnumerable<ClumpPrimitive> clumps)
 		{
 			var pfs = new List<Polyface>();
-			foreach (ClumpPrimitive clump in clumps) pfs.Add(clump.GetPolyface());
+			foreach (AdkClumpPrimitive clump in clumps) pfs.Add(PrimitiveRecords.GetPolyface(clump.m_document, clump.m_rec));
 			return Polyface.Combine(pfs);
 		}
 

@@ -518,7 +518,10 @@ namespace Dravarel.AdkImp
 			}
 		}
 
-		string[] lines() { return (Text.Text ?? "").Replace("\r", "").Split('\n'); }
+		string[] lines()
+		{
+			return (Text.Text ?? "").TrimEnd(RichString.ParagraphSeparator).Split('\n', RichString.LineSeparator, RichString.ParagraphSeparator);
+		}
 
 		public override double Width
 		{
