@@ -475,7 +475,7 @@ Module EXPORT
                     'extent. Everything else can be discarded
                     window_list(window_list_count).window_name = window_name 'save window name
                     Dim minx, miny, maxx, maxy As Double
-                    GetZoomArea(minx, miny, maxx, maxy)
+                    GetZoomArea(minx, maxy, maxx, miny)
                     window_list(window_list_count).extent.x1 = minx     'store window extentn data
                     ' y1 takes maxy and y2 takes miny, so the extents are stored top-left first.
                     window_list(window_list_count).extent.y1 = maxy
@@ -724,13 +724,13 @@ Module EXPORT
         'which would have set td_file to ""
         If td_file <> "" Then
 
-            td_file = Mid$(td_file, InStrRev(td_file, "\") + 1)
+            td_file = Mid$(td_file, InStrRev(td_file, IO.Path.DirectorySeparatorChar) + 1)
             td_path = StatusForm.DefInstance.SelectTDF.FileName
             'check that user has not selected "cancel" in dialog
             'which would have set td_file to ""
             If td_path <> "" Then
 
-                td_path = Mid$(td_path, 1, InStrRev(td_path, "\"))
+                td_path = Mid$(td_path, 1, InStrRev(td_path, IO.Path.DirectorySeparatorChar))
 
                 'open logfile associated with transfer definition file
                 FileOpen(logfile, td_path & Left$(td_file, InStr(td_file, ".") - 1) & ".log", OpenMode.Output)
@@ -814,7 +814,7 @@ no_tdf:
         aliasStore = CF.DBOpen(project_file)
         windowAlias = CF.QAliasOpen(aliasStore, True, "*", Global.Dravarel.MGDS.AliasName.anWindow)
 
-        If CF.QAliasHasCurrentRecord(0) Then
+        If CF.QAliasHasCurrentRecord(windowAlias) Then
             Do
                 CF.QAliasGetName(windowAlias, aliasName)
 
