@@ -10,6 +10,7 @@ using System.Windows.Forms;
 using Dravarel.Adk;
 using Dravarel.Adk.UI;
 using Dravarel.Adk.UI.Controls;
+using Path = System.IO.Path;
 
 namespace ADKViewer {
 
@@ -754,7 +755,7 @@ public class Form1 : System.Windows.Forms.Form {
         ? (string[])e.Data.GetData( "FileDrop", true )
         : e.Data.GetDataPresent( "FileName", true )
         ? (string[])e.Data.GetData( "FileName", true )
-        : e.Data.GetDataPresent( "FileNameQ", true )
+        : e.Data.GetDataPresent( "FileNameW", true )
         ? (string[])e.Data.GetData( "FileNameW", true )
         : null;
       if( DoingExit ) {
@@ -779,7 +780,7 @@ public class Form1 : System.Windows.Forms.Form {
         ? (string[])e.Data.GetData( "FileDrop", true )
         : e.Data.GetDataPresent( "FileName", true )
         ? (string[])e.Data.GetData( "FileName", true )
-        : e.Data.GetDataPresent( "FileNameQ", true )
+        : e.Data.GetDataPresent( "FileNameW", true )
         ? (string[])e.Data.GetData( "FileNameW", true )
         : null;
       // Unlike DragEnter, every dropped name is passed on, and unsupported files show up in the

@@ -130,7 +130,7 @@ namespace ADKViewer
 				// An item not in the list yields an empty path.
 				return "";
 			}
-			return StringFromLabel(i + 1, item.Text);
+			return StringFromLabel(i, item.Text);
 		}
 
 		#region Private members
