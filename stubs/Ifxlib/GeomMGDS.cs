@@ -7,7 +7,7 @@ namespace Ifxlib.Geometry.MGDS
 {
     public static class GeomMGDS
     {
-        /// <summary>The current primitive's points as a closed path (x and y only).</summary>
+        /// <summary>The current primitive's points as a closed path (x and y only; arcs are taken as their chords).</summary>
         public static Path2D PrimitiveToPath()
         {
             int n = Cad.GetCurPriNP();

@@ -86,7 +86,8 @@ namespace Ifxlib.Geometry
 
         /// <summary>
         /// Cuts away the parts of each (convex) path of the block that lie outside the polygon:
-        /// each path is replaced by its intersection with the polygon's outline.
+        /// each path is replaced by its intersection with the polygon's outline. Where the outline
+        /// cuts one path into separate pieces, they stay one path joined along the path's edge.
         /// </summary>
         public void SnipDeleteOutside(Block2D block)
         {
