@@ -59,6 +59,20 @@ Friend Module Ui
         Return f.GetValue(o)
     End Function
 
+    ''' <summary>Runs the form's message loop as the program does; False when it was still open 5 s on.</summary>
+    Public Function RunEnds(f As Form) As Boolean
+        Dim ended = True
+        Dim guard As New System.Windows.Forms.Timer With {.Interval = 5000}
+        AddHandler guard.Tick, Sub()
+                                   ended = False
+                                   f.Close()
+                               End Sub
+        guard.Start()
+        Application.Run(f)
+        guard.Dispose()
+        Return ended
+    End Function
+
     ''' <summary>Types a key into a box's KeyPress handler; True when the box takes it.</summary>
     Public Function Key(f As Object, box As String, c As Char) As Boolean
         Dim e As New KeyPressEventArgs(c)

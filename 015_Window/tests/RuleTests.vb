@@ -67,6 +67,32 @@ Partial Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub ReadRefusesAnObjectWithoutWindowData()
+        Dim wall = "object 1 壁" & vbLf & "prim 実線01" & vbLf & "pt 0 0 0" & vbLf & "pt 900 0 0" & vbLf
+        Run(Sub()
+                Dim f = Start(Plan & wall, "point 400 0")
+                Try
+                    dlg.Answer = DialogResult.No
+                    f.FromCad.PerformClick()
+                    Assert.Equal({"このオブジェクトは必要なデータを持っていません。" & vbCrLf & "再度窓を指示しますか？"}, dlg.Messages)
+                    Assert.True(f.TanWnd.Checked AndAlso f.Enabled AndAlso f.ToCad.Enabled)
+                    Assert.Equal("WINDOW:SLI:1600:1250:PLAN", f.ObjNam.Text)
+                Finally
+                    f.Close()
+                End Try
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ToolEndsWhenTheSessionEnds()
+        Run(Sub()
+                Dim f = Prepare(Plan)
+                AddHandler f.Shown, Sub() Environment.SetEnvironmentVariable("CADSTUB_DRAWING", Nothing)
+                Assert.True(RunEnds(f))   ' the event manager reports the session closed
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub MwnKeysFollowTheFormAndMissingOnesKeepItsValues()
         Run(Sub()
                 Dim f = Start(Plan)

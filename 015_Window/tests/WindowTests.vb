@@ -173,8 +173,7 @@ Public Class WindowTests
                 ' As the program runs: the form's message loop, ended by the menu's 終了.
                 Dim f = Prepare(Plan)
                 AddHandler f.Shown, Sub() f.BeginInvoke(New Action(Sub() f.mnuExit_Click(Nothing, EventArgs.Empty)))
-                Application.Run(f)
-                Assert.True(f.IsDisposed)
+                Assert.True(RunEnds(f))
             End Sub)
     End Sub
 End Class
