@@ -693,6 +693,7 @@ int CadGetArgWF(Vec *pos, wch *snap, int max, const wch *prompt, int snapType)
         picks = xfopen(path, "r");
         setstr(&picks_path, path);
     }
+    if (picks) clearerr(picks);   /* lines added to the file since are read too */
     while (picks && fgets(line, sizeof line, picks))
         if (sscanf(line, "%31s %lf %lf %lf", word, &v.x, &v.y, &v.z) >= 1 && word[0] != '#') break;
         else strcpy(word, "quit");
