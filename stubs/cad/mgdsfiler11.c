@@ -5,7 +5,7 @@
 #include <stdlib.h>
 #include <string.h>
 
-typedef struct { Drawing *d; int lay, obj; char *lpat, *opat, *mnem, *mval; } Open;
+typedef struct { Drawing *d; int lay, obj; char *lpat, *opat, *mnem, *mval; } Open;   /* a file and its search */
 static Open files[32], dbs[32], prj;
 static struct { int db, pos, kind; char *filter; } q[32];
 static int inits;
@@ -74,7 +74,6 @@ int CFFindNextPrjLayer(void)
 }
 int CFFindFirstPrjLayerW(const wch *db, const wch *lname, const wch *mnem, const wch *mval)
 {
-    close_in(&prj, 0);
     if (prj.d) dwg_free(prj.d);
     free(prj.lpat); free(prj.mnem); free(prj.mval);
     memset(&prj, 0, sizeof prj);

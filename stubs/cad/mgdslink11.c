@@ -241,13 +241,12 @@ int CadDeleteLayer(int link, int save)
     for (int i = 0; i < D->nw; i++)
         for (int j = D->wnd[i].nph - 1; j >= 0; j--)
             if (D->wnd[i].ph[j].link == link) {
-                free(D->wnd[i].ph[j].name);
+                free(D->wnd[i].ph[j].name); atts_free(&D->wnd[i].ph[j].opts);
                 memmove(&D->wnd[i].ph[j], &D->wnd[i].ph[j + 1], sizeof(Phase) * (--D->wnd[i].nph - j));
                 if (i == cur_w) cur_ph = -1;
             }
     while (l->no) remove_obj(l, l->objs[0].link);
-    for (int k = 0; k < l->atts.n; k++) { free(l->atts.a[k].key); free(l->atts.a[k].val); }
-    free(l->atts.a); free(l->objs); free(l->name);
+    atts_free(&l->atts); free(l->objs); free(l->name);
     memmove(l, l + 1, sizeof(Layer) * (D->lay + --D->nl - l));
     for (int i = nsel - 1; i >= 0; i--) if (sel[i][0] == link) { sel[i][0] = sel[nsel - 1][0]; sel[i][1] = sel[--nsel][1]; }
     if (cur_lay == link) { cur_lay = 0; cur_obj = 0; cur_prim = -1; }
@@ -445,7 +444,7 @@ int CadCloseWindow(int save)
 {
     NEED(W(), "window", 0)
     Wnd *w = W();
-    for (int j = 0; j < w->nph; j++) free(w->ph[j].name);
+    for (int j = 0; j < w->nph; j++) { free(w->ph[j].name); atts_free(&w->ph[j].opts); }
     free(w->ph); free(w->name); free(w->units);
     memmove(w, w + 1, sizeof(Wnd) * (--D->nw - cur_w));
     set_window(D->nw - 1);
@@ -579,9 +578,7 @@ static void remove_obj(Layer *l, int link)
 {
     Obj *o = lay_obj(l, link);
     for (int k = 0; k < o->np; k++) { free(o->prims[k].style); free(o->prims[k].p); }
-    free(o->prims); free(o->name);
-    for (int k = 0; k < o->atts.n; k++) { free(o->atts.a[k].key); free(o->atts.a[k].val); }
-    free(o->atts.a);
+    free(o->prims); free(o->name); atts_free(&o->atts);
     memmove(o, o + 1, sizeof(Obj) * (l->objs + --l->no - o));
 }
 int CadDeleteSelection(void)

@@ -88,29 +88,24 @@ void att_set(Atts *a, const char *key, const char *val)
     a->a[a->n++].val = xstrdup(val);
 }
 
-void att_del(Atts *a, const char *key)
-{
-    for (int i = 0; i < a->n; i++)
-        if (!strcasecmp(a->a[i].key, key)) { free(a->a[i].key); free(a->a[i].val); a->a[i] = a->a[--a->n]; return; }
-}
-
 FILE *xfopen(const char *path, const char *mode)
 {
-    char p[4096];
+    char p[4096], q[4352];
     snprintf(p, sizeof p, "%s", path);
     for (char *c = p; *c; c++) if (*c == '\\') *c = '/';
     FILE *f = fopen(p, mode);
-    char *slash = strrchr(p, '/');
     if (f || *mode != 'r') return f;
-    DIR *dir = opendir(slash ? (slash == p ? "/" : (*slash = 0, p)) : ".");
+    char *slash = strrchr(p, '/'), *base = slash ? slash + 1 : p;
+    const char *dir = !slash ? "." : slash == p ? "" : p;
+    if (slash) *slash = 0;
+    DIR *d = opendir(*dir ? dir : "/");
     struct dirent *e;
-    while (dir && !f && (e = readdir(dir)))
-        if (!strcasecmp(e->d_name, slash ? slash + 1 : p)) {
-            char q[4096 + 256];
-            snprintf(q, sizeof q, "%s/%s", slash ? (*p ? p : "") : ".", e->d_name);
+    while (d && !f && (e = readdir(d)))
+        if (!strcasecmp(e->d_name, base)) {
+            snprintf(q, sizeof q, "%s/%s", dir, e->d_name);
             f = fopen(q, mode);
         }
-    if (dir) closedir(dir);
+    if (d) closedir(d);
     return f;
 }
 
@@ -355,7 +350,7 @@ int dwg_save(Drawing *d, const char *path, int onlyWnd)
     return 1;
 }
 
-static void atts_free(Atts *a)
+void atts_free(Atts *a)
 {
     for (int i = 0; i < a->n; i++) { free(a->a[i].key); free(a->a[i].val); }
     free(a->a);

@@ -38,7 +38,7 @@ int put16(wch *buf, int max, const char *s);   /* UTF-8 -> UTF-16 buffer of max,
 int wild(const char *pat, const char *s);      /* * and ? match, case-blind for ASCII */
 const char *att_get(Atts *a, const char *key);
 void att_set(Atts *a, const char *key, const char *val);
-void att_del(Atts *a, const char *key);
+void atts_free(Atts *a);
 void *grow(void *p, int n, int size);          /* room for n+1 elements */
 
 /* files */
