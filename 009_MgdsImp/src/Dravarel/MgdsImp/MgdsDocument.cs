@@ -15,7 +15,7 @@ namespace Dravarel.MgdsImp {
   internal class MgdsDocument : Dravarel.Adk.MicroGDS.IDocumentHelper {
     readonly Dravarel.Adk.Document application;
     readonly Dravarel.Adk.Internal.IDocumentHelper grin;
-    Selection selection;
+    Dravarel.Adk.Selection selection;
 
     internal MgdsDocument(Dravarel.Adk.Document application) {
       this.application = application;
@@ -24,7 +24,7 @@ namespace Dravarel.MgdsImp {
 
     public Dravarel.Adk.Document Document { get; set; }
 
-    public Selection Selection => selection ?? (selection = new Selection(application));
+    public Dravarel.Adk.Selection Selection => selection ?? (selection = new Dravarel.Adk.Selection(application));
     public Obj SetObj { get; set; }
     public ILayerLike SetLayerLike { get; set; }
     public string SetLinestyleName { get; set; }
