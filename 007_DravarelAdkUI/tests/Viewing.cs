@@ -9,6 +9,9 @@ using Xunit;
 using Point = Dravarel.Adk.Point;
 using View = Dravarel.Adk.View;
 
+// the viewers and forms of the tests share one Windows Forms thread
+[assembly: CollectionBehavior( DisableTestParallelization = true )]
+
 namespace Dravarel.Adk.UI.Tests
 {
 	/// <summary>
@@ -45,6 +48,9 @@ namespace Dravarel.Adk.UI.Tests
 
 		public void Dispose()
 		{
+			// a processor's pending double-click timer must not reach the disposed viewer
+			if( viewer.CommandProcessor != null )
+				( (IDisposable)viewer.CommandProcessor ).Dispose();
 			form.Dispose();
 			session.Dispose();
 		}

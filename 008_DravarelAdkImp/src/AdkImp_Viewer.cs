@@ -27,7 +27,7 @@ namespace Dravarel.AdkImp
         /// </summary>
         private AdkWindow m_dataSource;
         private DisplaySettings m_settings;
-        private Selection m_extraData;
+        private Dravarel.Adk.Selection m_extraData;
 		private ViewerPresentation m_extraDataPresentation;
 		[NonSerialized]
         private Rectangle m_spaceForDrawingWindow;
@@ -63,11 +63,28 @@ namespace Dravarel.AdkImp
                 }
                 return m_settings;
             }
+            set
+            {
+                if (m_disposed)
+                {
+                    throw new ObjectDisposedException("Dravarel.Adk.Viewer");
+                }
+                if (value == null)
+                {
+                    throw new ArgumentNullException("value");
+                }
+                EventHandler handler = new EventHandler(onSettingsChanged);
+                m_settings.SettingChanged -= handler;
+                m_settings = value;
+                m_settings.SettingChanged += handler;
+                onSettingsChanged(this, EventArgs.Empty);
+            }
         }
 
         public ViewerImp()
 		{
 			m_settings = new DisplaySettings();
+			m_settings.SettingChanged += new EventHandler(onSettingsChanged);
 		}
 
         private void finalizeViewer()
@@ -85,7 +102,7 @@ namespace Dravarel.AdkImp
             {
                 m_disposed = true;
                 ViewerPresentation presentation = null;
-                Selection selection = m_extraData;
+                Dravarel.Adk.Selection selection = m_extraData;
                 if (selection != null)
                 {
                     ((IDisposable)selection).Dispose();
@@ -210,7 +227,7 @@ namespace Dravarel.AdkImp
 
 namespace Dravarel.AdkImp
 {
-	public class ViewerOverlay : OverlayImp
+	public partial class ViewerOverlay : OverlayImp
 	{
 		private unsafe NativeOverlay* nativeOverlay;
 		private Control viewer;

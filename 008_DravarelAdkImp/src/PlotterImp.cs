@@ -9,6 +9,19 @@ namespace Dravarel.AdkImp
     public class PlotterImp
     {
         /// <summary>
+        /// Draws the window through the view, widened to the rectangle's proportions, within the
+        /// rectangle (in the Graphics' page units), in hairlines.
+        /// </summary>
+        public static void Draw(Dravarel.Adk.Window window, Dravarel.Adk.UI.DisplaySettings settings, Dravarel.Adk.View view, Graphics graphics, float left, float top, float width, float height)
+        {
+            RectangleF viewport = new RectangleF(left, top, width, height);
+            global::System.Drawing.Drawing2D.GraphicsState state = graphics.Save();
+            graphics.SetClip(viewport);
+            ViewerImp.drawWindow((AdkWindow)window, ViewerImp.fitted(view, width, height), graphics, viewport, 0f);
+            graphics.Restore(state);
+        }
+
+        /// <summary>
         /// Returns the printable-area offset mapped from device to world coordinates. GetDeviceCaps
         /// indices 112 and 113 are read as the X and Y offsets; they are negated so the device
         /// point maps to paper position (0,0).

@@ -369,3 +369,12 @@ namespace Dravarel.AdkImp
         }
     }
 }
+
+namespace Dravarel.AdkImp
+{
+    /// <summary>Where on the viewer the buttons and zoom bar appear.</summary>
+    public enum ButtonOrientation { Top, Bottom, Left, Right }
+
+    /// <summary>What the nudge buttons do.</summary>
+    public enum NudgeMode { Swing, Move, Zoom }
+}

@@ -41,7 +41,7 @@ namespace Dravarel.AdkImp
                 this.eor();
             }
         }
-        public sealed override void Dispose()
+        public void Dispose()
         {
             this.Dispose(true);
             GC.SuppressFinalize(this);

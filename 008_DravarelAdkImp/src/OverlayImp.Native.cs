@@ -1,0 +1,18 @@
+using System;
+using AdkKernel;
+
+namespace Dravarel.AdkImp
+{
+    /// <summary>The kernel tells the overlay, through its adaptor, when its contents are lost.</summary>
+    public abstract partial class OverlayImp : IOverlayInvalidated
+    {
+        /// <summary>Frees the invalidation adaptor; the kernel stopped calling it when its overlay went.</summary>
+        private unsafe void emj()
+        {
+            InvalidatedOverlayAdaptor* adaptor = this.invalidatedSubscription;
+            this.invalidatedSubscription = null;
+            if (adaptor != null)
+                Module1.delete(adaptor, 40ul);
+        }
+    }
+}
