@@ -6,6 +6,17 @@ namespace Dravarel.AdkImp
     /// <summary>The kernel tells the overlay, through its adaptor, when its contents are lost.</summary>
     public abstract partial class OverlayImp : IOverlayInvalidated
     {
+        /// <summary>
+        /// The kernel remade the overlay's surface: the Graphics over the old one goes, the
+        /// subscribers draw again and the result is shown.
+        /// </summary>
+        void IOverlayInvalidated.RaiseInvalidated()
+        {
+            this.Render();
+            this.RaiseInvalidated();
+            this.Render();
+        }
+
         /// <summary>Frees the invalidation adaptor; the kernel stopped calling it when its overlay went.</summary>
         private unsafe void emj()
         {
