@@ -117,6 +117,7 @@ namespace Dravarel.AdkImp
                 System.Drawing.Drawing2D.GraphicsState state = graphics.Save();
                 graphics.SetClip(space);
                 drawWindow(m_dataSource, view, graphics, viewport, m_settings.LineWidth);
+                drawExtraData(view, graphics, viewport);
                 graphics.Restore(state);
             }
             ViewGraphicsWindow* graph = graphicsChild(viewer.Handle);
@@ -132,6 +133,26 @@ namespace Dravarel.AdkImp
                     Point d = toDisplay(view, viewport, new Point(x, y, z));
                     return new PointF((float)d.X, (float)d.Y);
                 }, view.ColorMode == ColorMode.Mono, lineWidth);
+        }
+
+        /// <summary>The extra data's primitives over the drawing, in its presentation's colour (red when unset), unless invisible.</summary>
+        private unsafe void drawExtraData(View view, Graphics graphics, RectangleF viewport)
+        {
+            ViewerPresentation presentation = m_extraDataPresentation;
+            if (m_extraData == null || (presentation != null && presentation.Status == PhaseStatus.Invisible))
+                return;
+            ColorDefinition c = presentation == null ? ColorDefinition.Unset : presentation.ColorDefinition;
+            var prims = new System.Collections.Generic.List<ulong>();
+            foreach (Primitive prim in m_extraData.GetPrimitives<Primitive>())
+                prims.Add(((IDocObject)prim).Rec);
+            using (Pen pen = new Pen(c.IsUnset || c.IsIndex ? Color.Red : Color.FromArgb(c.Argb), 2))
+            using (DocInterlock l = new DocInterlock(m_dataSource.m_document, false, false))
+                foreach (ulong prim in prims)
+                    AdkNative.DrawPrimitive(l.adkDoc(), prim, graphics, delegate(double x, double y, double z)
+                    {
+                        Point d = toDisplay(view, viewport, new Point(x, y, z));
+                        return new PointF((float)d.X, (float)d.Y);
+                    }, pen);
         }
 
         /// <summary>Shows the window from its default saved view; with none, from a view fitting its extent.</summary>

@@ -178,18 +178,24 @@ public static unsafe partial class AdkNative
                 if (!mono && c != null && c.StartsWith("argb "))
                     color = Color.FromArgb(int.Parse(c.Substring(5), System.Globalization.CultureInfo.InvariantCulture));
                 using (var pen = new Pen(color, lineWidth))
-                    foreach (double[] line in Lines(doc, prim))
-                    {
-                        var pts = new PointF[line.Length / 3];
-                        for (int i = 0; i < pts.Length; i++) pts[i] = project(line[3 * i], line[3 * i + 1], line[3 * i + 2]);
-                        if (pts.Length > 1) g.DrawLines(pen, pts);
-                    }
+                    DrawPrimitive(doc, prim, g, project, pen);
                 double[] axes = GetNumbers(doc, prim, "axes");
                 string text = GetText(doc, prim, "text");
                 if (axes.Length >= 3 && text != null)
                     using (var brush = new SolidBrush(color))
                         g.DrawString(System.Text.RegularExpressions.Regex.Replace(text, "<[^>]*>", ""), SystemFonts.DefaultFont, brush, project(axes[0], axes[1], axes[2]));
             }
+    }
+
+    /// <summary>Draws a primitive's lines with the pen.</summary>
+    public static void DrawPrimitive(AdkDoc* doc, ulong prim, Graphics g, Projection project, Pen pen)
+    {
+        foreach (double[] line in Lines(doc, prim))
+        {
+            var pts = new PointF[line.Length / 3];
+            for (int i = 0; i < pts.Length; i++) pts[i] = project(line[3 * i], line[3 * i + 1], line[3 * i + 2]);
+            if (pts.Length > 1) g.DrawLines(pen, pts);
+        }
     }
 
     /// <summary>The layer records of a window's phases whose status is at least minStatus.</summary>
