@@ -23,13 +23,12 @@ namespace ADKViewer.Tests
 		const BindingFlags own = BindingFlags.NonPublic | BindingFlags.Instance;
 		Form1 form;
 
-		public Jobs()
-		{
-			// each test starts with no recent files
-			Registry.CurrentUser.DeleteSubKeyTree( @"Software\Dravarel\MicroGDS Viewer", false );
-		}
+		// each test starts with no recent files, and leaves none
+		public Jobs() { forget(); }
 
-		public void Dispose() { stop(); }
+		public void Dispose() { stop(); forget(); }
+
+		static void forget() { Registry.CurrentUser.DeleteSubKeyTree( @"Software\Dravarel\MicroGDS Viewer", false ); }
 
 		void stop()
 		{
