@@ -29,5 +29,23 @@ namespace Dravarel.Adk.MicroGDS.Tests {
       // A second Dispose must not release the mutex again.
       c.Dispose();
     }
+
+    [Fact]
+    public void CurrentDocumentIsTheLastOpenedAndKeepsItsSettingsUntilClosed() {
+      Dravarel.MgdsImp.Session.SetHost();
+      Session host = Session.Host;
+      using (new Conversation(host)) {
+        Dravarel.Adk.Document.Create(host, "first");
+        Dravarel.Adk.Document second = Dravarel.Adk.Document.Create(host, "second");
+        Document current = host.CurrentDocument;
+        Assert.Equal("second", current.Name);
+        current.SetLinestyleName = "DASHED";
+        Assert.Same(current, host.CurrentDocument);
+        second.Close();
+        new Dravarel.MgdsImp.HostCommand().PurgeClosedDocuments();
+        Assert.Equal("first", host.CurrentDocument.Name);
+        Assert.Null(host.CurrentDocument.SetLinestyleName);
+      }
+    }
   }
 }

@@ -35,7 +35,7 @@ namespace Dravarel.MgdsImp {
     /// Called by MicroGDSHost inside each new AppDomain before anything else runs there.
     /// </summary>
     public static void SetHost() {
-      Host = new Session(null);
+      Host = new Session(new Dravarel.Adk.UI.Session());
     }
 
     public override string FontFolder {

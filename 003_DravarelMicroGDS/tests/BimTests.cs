@@ -1,0 +1,130 @@
+using System.Linq;
+
+using Dravarel.Adk;
+using Dravarel.Adk.UI;
+using Dravarel.MicroGDS.BIM;
+using Xunit;
+using mIfc = Dravarel.MicroGDS.Ifc;
+
+namespace Dravarel.MicroGDS.Tests {
+  /// <summary>
+  /// The BIM classes called as the CAD program calls them, on a drawing made through the host
+  /// session that MicroGDSHost gives each domain.
+  /// </summary>
+  public class BimTests {
+    // The kernel stand-in's attribute lookup reads '#' as a digit wildcard, so it finds none of the
+    // Ifc mnemonics ("IfcMaterialLayer#LayerThickness#1", ...) that these tests store.
+    const string hashMnemonics = "stubs/AdkKernel: FindAttribute reads '#' in a mnemonic as a digit wildcard";
+
+    readonly Layer layer;
+
+    public BimTests() {
+      Dravarel.MgdsImp.Session.SetHost();
+      layer = Layer.Create(Document.Create(Dravarel.Adk.MicroGDS.Session.Host, "bim"), "BIM");
+    }
+
+    static void store(IAttributed on, params AttVal[] values) {
+      foreach (AttVal v in values) {
+        v.StoreTo(on);
+      }
+    }
+
+    static AttVal[] materialLayer(int i, double thickness, string name) => new[] {
+      AttVal.Length("IfcMaterialLayer#LayerThickness#" + i, thickness),
+      AttVal.Text("IfcMaterial#Name#" + i, name), AttVal.Text("IfcMaterial#MGDSSection-Linestyle#" + i, "DEFAULT") };
+
+    static Hit objHit(PlainObj obj, Point at) =>
+      new Hit(obj.Document, HitGeometry.Obj | HitGeometry.Position, SnapType.Fixed, at, default(Arc), obj.Layer, obj, null, 0, 0, Justification.CenterCenter);
+
+    PlainObj wall() {
+      PlainObj w = PlainObj.Create(layer, null, "IfcWallStandardCase");
+      LinePrimitive axis = LinePrimitive.Create(w, null, new Polyline(new Point(0, 0, 0), new Point(6000, 0, 0)), "DEFAULT");
+      store(axis, AttVal.Length("IfcExtrudedAreaSolid#Depth", 2700), AttVal.Length("IfcMaterialLayer#LayerThickness#2", 50));
+      store(axis, materialLayer(1, 100, "BRICK").Concat(materialLayer(3, 100, "BLOCK")).ToArray());
+      TextPrimitive.Create(w, null, new RichString("old"), "DEFAULT", new Point(0, 0, 0), Justification.CenterCenter);
+      new WallStandardCase().OnEdit(null, w);
+      return w;
+    }
+
+    [Fact(Skip = hashMnemonics)]
+    public void WallFromALineGetsAClumpPerSolidLayerAndItsOffsets() {
+      PlainObj w = wall();
+      Assert.Equal(new[] { "BRICK", "BLOCK" }, w.GetPrimitives<ClumpPrimitive>().Select(c => c.MaterialName).ToArray());
+      Assert.All(w.GetPrimitives<ClumpPrimitive>(), c => Assert.Equal(6000 * 100 * 2700.0, c.Volume(), 0));
+      Assert.Empty(w.GetPrimitives<TextPrimitive>());
+      LinePrimitive axis = w.GetPrimitives<LinePrimitive>().Single();
+      Assert.Equal(250, ((LengthAttributeDatum)axis.AttributeData["*IOILeftOffset"])[0], 6);
+      Assert.Equal(0, ((LengthAttributeDatum)axis.AttributeData["*IOIRightOffset"])[0], 6);
+    }
+
+    [Fact(Skip = hashMnemonics)]
+    public void SlabFromAClosedOutlineGetsAClumpPerLayer() {
+      PlainObj slab = PlainObj.Create(layer, null, "IfcSlab");
+      LinePrimitive.Create(slab, null, new Polyline(new Point(0, 0, 0), new Point(6000, 0, 0), new Point(6000, 4000, 0), new Point(0, 4000, 0), new Point(0, 0, 0)), "DEFAULT");
+      LinePrimitive.Create(slab, null, new Polyline(new Point(0, 0, 0), new Point(1000, 1000, 0)), "DEFAULT");
+      store(slab, materialLayer(1, 200, "CONCRETE"));
+      store(slab, AttVal.Text("IfcSlab#MGDSLinestyle", "SLAB"));
+      new Slab().OnEdit(null, slab);
+      Assert.Equal(6000 * 4000 * 200.0, slab.GetPrimitives<ClumpPrimitive>().Single().Volume(), 0);
+      Assert.All(slab.GetPrimitives<LinePrimitive>(), l => Assert.Equal("SLAB", l.LinestyleName));
+    }
+
+    [Fact]
+    public void DoorGetsItsCutterAndWhenPlacedInAWallIsLinkedBothWays() {
+      PlainObj w = wall(), door = PlainObj.Create(layer, null, "IfcDoor");
+      door.Axes = new Axes(new Point(1000, 0, 0));
+      var doorClass = new Door();
+      doorClass.OnEdit(null, door);
+      ClumpPrimitive cutter = door.GetPrimitives<ClumpPrimitive>().Single(c => c.AttributeData["*IOICutter"] != null);
+      // 1000 wide, 2250 high, through the wall and 100 past each side of the 50/50 default.
+      Assert.Equal(1000 * 2250 * 300.0, cutter.Volume(), 0);
+      Assert.Contains(door.GetPrimitives<LinePrimitive>(), l => l.LinestyleName == "MASK");
+
+      Hit what = objHit(door, door.Axes.Origin), where = objHit(w, door.Axes.Origin);
+      doorClass.OnPlaced(what, where);
+      Hit inserted = ((LinkAttributeDatum)door.AttributeData["*IOIInsertedIn"])[0];
+      Assert.Equal(w.GetPrimitives<LinePrimitive>().Single().LinkNumber, inserted.Primitive.LinkNumber);
+      var wallClass = new WallStandardCase();
+      wallClass.OnOtherPlaced(where, what);
+      Assert.Equal(door.LinkNumber, ((LinkAttributeDatum)w.AttributeData["*IOICutters"]).Cast<Hit>().Single().Obj.LinkNumber);
+    }
+
+    [Fact(Skip = hashMnemonics)]
+    public void WindowGetsItsCutterAndAChangedBaseHeightConstrainsIt() {
+      PlainObj before = PlainObj.Create(layer, null, "IfcWindow"), window = PlainObj.Create(layer, null, "IfcWindow");
+      store(before, AttVal.Length("IfcOpening#MGDSBaseHeight", 0));
+      store(window, AttVal.Length("IfcWindow#OverallWidth", 1200), AttVal.Length("IfcWindow#OverallHeight", 1000),
+        AttVal.Length("IfcOpening#MGDSBaseHeight", 900), AttVal.Enum("IfcOpening#MGDSBaseHeightMode", mIfc.BaseHeightMode.FREE));
+      new Dravarel.MicroGDS.BIM.Window().OnEdit(before, window);
+      ClumpPrimitive cutter = window.GetPrimitives<ClumpPrimitive>().Single(c => c.AttributeData["*IOICutter"] != null);
+      Assert.Equal(1200 * 1000 * 300.0, cutter.Volume(), 0);
+      Assert.Equal((int)mIfc.BaseHeightMode.CONSTRAINED, ((EnumerationAttributeDatum)window.AttributeData["IfcOpening#MGDSBaseHeightMode"])[0]);
+    }
+
+    [Fact]
+    public void UserOpeningCopiesItsTagsAndDropsStaleCopies() {
+      PlainObj opening = PlainObj.Create(layer, null, "Opening");
+      LinePrimitive tagged = LinePrimitive.Create(opening, null, new Polyline(new Point(0, 0, 0), new Point(1, 0, 0)), "DEFAULT");
+      LinePrimitive stale = LinePrimitive.Create(opening, null, new Polyline(new Point(0, 0, 0), new Point(0, 1, 0)), "DEFAULT");
+      store(tagged, AttVal.Text("IOICutter", "Yes"));
+      store(stale, AttVal.Text("*IOICutter", "Yes"));
+      new UserOpening().OnEdit(null, opening);
+      Assert.Equal("Yes", ((TextAttributeDatum)tagged.AttributeData["*IOICutter"]).Text);
+      Assert.Null(stale.AttributeData["*IOICutter"]);
+    }
+
+    [Fact]
+    public void DetailViewCutsAtTheWindowsSectionHeight() {
+      PlainObj w = wall();
+      Dravarel.Adk.Window plan = Dravarel.Adk.Window.Create(layer.Document, "Plan");
+      Phase.Create(plan, null, layer.LinkNumber, PhaseStatus.Editable);
+      View old = new View(), v = new View();
+      v.DrawingStyle = "Detail";
+      new DetailView().OnEdit(plan, old, ref v);
+      Plane cut = ((ViewClipPlanes)v.GetClip()).Planes.Single();
+      Assert.Equal(-1, cut.Normal.Z, 9);
+      Assert.Equal(1500, cut.Project(new Point(0, 0, 0)).Z, 6);
+      Assert.Equal(View.ProjectionType.PARALLEL, v.ViewType);
+    }
+  }
+}
