@@ -32,7 +32,8 @@ namespace Dravarel.MgdsImp {
     }
 
     /// <summary>
-    /// Called by MicroGDSHost inside each new AppDomain before anything else runs there.
+    /// Called by MicroGDSHost inside each new AppDomain before anything else runs there. The CAD
+    /// program's session is the ADK implementation's (008, over the kernel stand-in here).
     /// </summary>
     public static void SetHost() {
       Host = new Session(new Dravarel.Adk.UI.Session());
