@@ -12,10 +12,6 @@ namespace Dravarel.MicroGDS.Tests {
   /// session that MicroGDSHost gives each domain.
   /// </summary>
   public class BimTests {
-    // The kernel stand-in's attribute lookup reads '#' as a digit wildcard, so it finds none of the
-    // Ifc mnemonics ("IfcMaterialLayer#LayerThickness#1", ...) that these tests store.
-    const string hashMnemonics = "stubs/AdkKernel: FindAttribute reads '#' in a mnemonic as a digit wildcard";
-
     readonly Layer layer;
 
     public BimTests() {
@@ -46,7 +42,7 @@ namespace Dravarel.MicroGDS.Tests {
       return w;
     }
 
-    [Fact(Skip = hashMnemonics)]
+    [Fact]
     public void WallFromALineGetsAClumpPerSolidLayerAndItsOffsets() {
       PlainObj w = wall();
       Assert.Equal(new[] { "BRICK", "BLOCK" }, w.GetPrimitives<ClumpPrimitive>().Select(c => c.MaterialName).ToArray());
@@ -57,7 +53,7 @@ namespace Dravarel.MicroGDS.Tests {
       Assert.Equal(0, ((LengthAttributeDatum)axis.AttributeData["*IOIRightOffset"])[0], 6);
     }
 
-    [Fact(Skip = hashMnemonics)]
+    [Fact]
     public void SlabFromAClosedOutlineGetsAClumpPerLayer() {
       PlainObj slab = PlainObj.Create(layer, null, "IfcSlab");
       LinePrimitive.Create(slab, null, new Polyline(new Point(0, 0, 0), new Point(6000, 0, 0), new Point(6000, 4000, 0), new Point(0, 4000, 0), new Point(0, 0, 0)), "DEFAULT");
@@ -89,7 +85,7 @@ namespace Dravarel.MicroGDS.Tests {
       Assert.Equal(door.LinkNumber, ((LinkAttributeDatum)w.AttributeData["*IOICutters"]).Cast<Hit>().Single().Obj.LinkNumber);
     }
 
-    [Fact(Skip = hashMnemonics)]
+    [Fact]
     public void WindowGetsItsCutterAndAChangedBaseHeightConstrainsIt() {
       PlainObj before = PlainObj.Create(layer, null, "IfcWindow"), window = PlainObj.Create(layer, null, "IfcWindow");
       store(before, AttVal.Length("IfcOpening#MGDSBaseHeight", 0));

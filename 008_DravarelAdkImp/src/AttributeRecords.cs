@@ -27,7 +27,7 @@ namespace Dravarel.AdkImp
 
         /// <summary>
         /// The first datum of the attributed entities whose institution letter is in the path (null:
-        /// the entity itself) and whose mnemonic matches (null: any); the path's segments are tried in
+        /// the entity itself) and whose mnemonic is the one named (null: any); the path's segments are tried in
         /// order. Entities are given as letter, entity pairs.
         /// </summary>
         internal static AttributeDatum Find(string path, string mnemonic, params object[] letterEntityPairs)
@@ -37,7 +37,7 @@ namespace Dravarel.AdkImp
                 for (int i = 0; i + 1 < letterEntityPairs.Length; i += 2)
                     if (segment.IndexOf((char)letterEntityPairs[i]) >= 0)
                         foreach (AttributeDatum datum in ((IAttributed)letterEntityPairs[i + 1]).AttributeData)
-                            if (AdkNative.WildMatch(mnemonic, datum.MnemonicName))
+                            if (mnemonic == null || string.Equals(mnemonic, datum.MnemonicName, StringComparison.OrdinalIgnoreCase))
                                 return datum;
             return null;
         }
