@@ -10,6 +10,9 @@ using Dravarel.Adk.UI;
 using Microsoft.Win32;
 using Xunit;
 
+// the forms of Mono's WinForms share one X connection: one test at a time
+[assembly: CollectionBehavior( DisableTestParallelization = true )]
+
 namespace ADKViewer.Tests
 {
 	/// <summary>

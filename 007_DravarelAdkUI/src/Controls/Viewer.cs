@@ -87,10 +87,10 @@ namespace Dravarel.Adk.UI.Controls
 				if( overlays != null ) overlays.Dispose();
 				if( graphicsSupport != null ) graphicsSupport.Dispose();
 			}
-			// base.Dispose is not called here; both fields are cleared whether or not disposing is
-			// true.
+			// both fields are cleared whether or not disposing is true
 			graphicsSupport = null; //set dangling pointer here since dispose called from base
 			overlays = null;
+			base.Dispose(disposing);
 		}
 	
 		/// <summary>
