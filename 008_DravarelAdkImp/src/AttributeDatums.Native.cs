@@ -34,6 +34,62 @@ namespace Dravarel.AdkImp
             document.SetNumbers(rec, "values", values.ToArray());
         }
 
+        /// <summary>The list operations the numeric data share, over their stored numbers.</summary>
+        internal static T Get<T>(AdkDocument document, ulong rec, int index, Func<double, T> fromStored)
+        {
+            List<double> values = Values(document, rec);
+            Check(index, values.Count);
+            return fromStored(values[index]);
+        }
+
+        internal static void Set(AdkDocument document, ulong rec, int index, double stored)
+        {
+            List<double> values = Values(document, rec);
+            Check(index, values.Count);
+            values[index] = stored;
+            Store(document, rec, values);
+        }
+
+        internal static int Add(AdkDocument document, ulong rec, double stored)
+        {
+            List<double> values = Values(document, rec);
+            values.Add(stored);
+            Store(document, rec, values);
+            return values.Count - 1;
+        }
+
+        internal static void CopyTo<T>(AdkDocument document, ulong rec, Array array, int index, Func<double, T> fromStored)
+        {
+            List<double> values = Values(document, rec);
+            for (int i = 0; i < values.Count; i++)
+                array.SetValue(fromStored(values[i]), index + i);
+        }
+
+        internal static int IndexOf(AdkDocument document, ulong rec, Func<double, bool> matches)
+        {
+            List<double> values = Values(document, rec);
+            for (int i = 0; i < values.Count; i++)
+                if (matches(values[i]))
+                    return i;
+            return -1;
+        }
+
+        internal static void Insert(AdkDocument document, ulong rec, int index, double stored)
+        {
+            List<double> values = Values(document, rec);
+            Check(index, values.Count + 1);
+            values.Insert(index, stored);
+            Store(document, rec, values);
+        }
+
+        internal static void RemoveAt(AdkDocument document, ulong rec, int index)
+        {
+            List<double> values = Values(document, rec);
+            Check(index, values.Count);
+            values.RemoveAt(index);
+            Store(document, rec, values);
+        }
+
         internal static unsafe List<string> Texts(AdkDocument document, ulong rec)
         {
             using (DocInterlock l = new DocInterlock(document, false, false))
@@ -131,56 +187,21 @@ namespace Dravarel.AdkImp
 
         public override double this[int index]
         {
-            get
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                return fromStored(values[index]);
-            }
-            set
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                values[index] = toStored(value);
-                DatumRecords.Store(m_document, m_rec, values);
-            }
+            get { return DatumRecords.Get(m_document, m_rec, index, fromStored); }
+            set { DatumRecords.Set(m_document, m_rec, index, toStored(value)); }
         }
 
-        public override int Add(double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            values.Add(toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-            return values.Count - 1;
-        }
+        public override int Add(double value) { return DatumRecords.Add(m_document, m_rec, toStored(value)); }
 
         public override void Clear() { DatumRecords.Store(m_document, m_rec, new List<double>()); }
 
         public override bool Contains(double value) { return IndexOf(value) >= 0; }
 
-        public override void CopyTo(Array array, int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                array.SetValue(fromStored(values[i]), index + i);
-        }
+        public override void CopyTo(Array array, int index) { DatumRecords.CopyTo(m_document, m_rec, array, index, fromStored); }
 
-        public override int IndexOf(double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                if (fromStored(values[i]) == value)
-                    return i;
-            return -1;
-        }
+        public override int IndexOf(double value) { return DatumRecords.IndexOf(m_document, m_rec, stored => fromStored(stored) == value); }
 
-        public override void Insert(int index, double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count + 1);
-            values.Insert(index, toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void Insert(int index, double value) { DatumRecords.Insert(m_document, m_rec, index, toStored(value)); }
 
         public override void Remove(double value)
         {
@@ -189,13 +210,7 @@ namespace Dravarel.AdkImp
                 RemoveAt(i);
         }
 
-        public override void RemoveAt(int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count);
-            values.RemoveAt(index);
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void RemoveAt(int index) { DatumRecords.RemoveAt(m_document, m_rec, index); }
     }
 
     sealed partial class AdkDoubleAttributeDatumEnumerator
@@ -269,56 +284,21 @@ namespace Dravarel.AdkImp
 
         public override float this[int index]
         {
-            get
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                return fromStored(values[index]);
-            }
-            set
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                values[index] = toStored(value);
-                DatumRecords.Store(m_document, m_rec, values);
-            }
+            get { return DatumRecords.Get(m_document, m_rec, index, fromStored); }
+            set { DatumRecords.Set(m_document, m_rec, index, toStored(value)); }
         }
 
-        public override int Add(float value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            values.Add(toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-            return values.Count - 1;
-        }
+        public override int Add(float value) { return DatumRecords.Add(m_document, m_rec, toStored(value)); }
 
         public override void Clear() { DatumRecords.Store(m_document, m_rec, new List<double>()); }
 
         public override bool Contains(float value) { return IndexOf(value) >= 0; }
 
-        public override void CopyTo(Array array, int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                array.SetValue(fromStored(values[i]), index + i);
-        }
+        public override void CopyTo(Array array, int index) { DatumRecords.CopyTo(m_document, m_rec, array, index, fromStored); }
 
-        public override int IndexOf(float value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                if (fromStored(values[i]) == value)
-                    return i;
-            return -1;
-        }
+        public override int IndexOf(float value) { return DatumRecords.IndexOf(m_document, m_rec, stored => fromStored(stored) == value); }
 
-        public override void Insert(int index, float value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count + 1);
-            values.Insert(index, toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void Insert(int index, float value) { DatumRecords.Insert(m_document, m_rec, index, toStored(value)); }
 
         public override void Remove(float value)
         {
@@ -327,13 +307,7 @@ namespace Dravarel.AdkImp
                 RemoveAt(i);
         }
 
-        public override void RemoveAt(int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count);
-            values.RemoveAt(index);
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void RemoveAt(int index) { DatumRecords.RemoveAt(m_document, m_rec, index); }
     }
 
     sealed partial class AdkSingleAttributeDatumEnumerator
@@ -407,56 +381,21 @@ namespace Dravarel.AdkImp
 
         public override int this[int index]
         {
-            get
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                return fromStored(values[index]);
-            }
-            set
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                values[index] = toStored(value);
-                DatumRecords.Store(m_document, m_rec, values);
-            }
+            get { return DatumRecords.Get(m_document, m_rec, index, fromStored); }
+            set { DatumRecords.Set(m_document, m_rec, index, toStored(value)); }
         }
 
-        public override int Add(int value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            values.Add(toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-            return values.Count - 1;
-        }
+        public override int Add(int value) { return DatumRecords.Add(m_document, m_rec, toStored(value)); }
 
         public override void Clear() { DatumRecords.Store(m_document, m_rec, new List<double>()); }
 
         public override bool Contains(int value) { return IndexOf(value) >= 0; }
 
-        public override void CopyTo(Array array, int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                array.SetValue(fromStored(values[i]), index + i);
-        }
+        public override void CopyTo(Array array, int index) { DatumRecords.CopyTo(m_document, m_rec, array, index, fromStored); }
 
-        public override int IndexOf(int value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                if (fromStored(values[i]) == value)
-                    return i;
-            return -1;
-        }
+        public override int IndexOf(int value) { return DatumRecords.IndexOf(m_document, m_rec, stored => fromStored(stored) == value); }
 
-        public override void Insert(int index, int value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count + 1);
-            values.Insert(index, toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void Insert(int index, int value) { DatumRecords.Insert(m_document, m_rec, index, toStored(value)); }
 
         public override void Remove(int value)
         {
@@ -465,13 +404,7 @@ namespace Dravarel.AdkImp
                 RemoveAt(i);
         }
 
-        public override void RemoveAt(int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count);
-            values.RemoveAt(index);
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void RemoveAt(int index) { DatumRecords.RemoveAt(m_document, m_rec, index); }
     }
 
     sealed partial class AdkIntegerAttributeDatumEnumerator
@@ -545,56 +478,21 @@ namespace Dravarel.AdkImp
 
         public override int this[int index]
         {
-            get
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                return fromStored(values[index]);
-            }
-            set
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                values[index] = toStored(value);
-                DatumRecords.Store(m_document, m_rec, values);
-            }
+            get { return DatumRecords.Get(m_document, m_rec, index, fromStored); }
+            set { DatumRecords.Set(m_document, m_rec, index, toStored(value)); }
         }
 
-        public override int Add(int value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            values.Add(toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-            return values.Count - 1;
-        }
+        public override int Add(int value) { return DatumRecords.Add(m_document, m_rec, toStored(value)); }
 
         public override void Clear() { DatumRecords.Store(m_document, m_rec, new List<double>()); }
 
         public override bool Contains(int value) { return IndexOf(value) >= 0; }
 
-        public override void CopyTo(Array array, int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                array.SetValue(fromStored(values[i]), index + i);
-        }
+        public override void CopyTo(Array array, int index) { DatumRecords.CopyTo(m_document, m_rec, array, index, fromStored); }
 
-        public override int IndexOf(int value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                if (fromStored(values[i]) == value)
-                    return i;
-            return -1;
-        }
+        public override int IndexOf(int value) { return DatumRecords.IndexOf(m_document, m_rec, stored => fromStored(stored) == value); }
 
-        public override void Insert(int index, int value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count + 1);
-            values.Insert(index, toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void Insert(int index, int value) { DatumRecords.Insert(m_document, m_rec, index, toStored(value)); }
 
         public override void Remove(int value)
         {
@@ -603,13 +501,7 @@ namespace Dravarel.AdkImp
                 RemoveAt(i);
         }
 
-        public override void RemoveAt(int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count);
-            values.RemoveAt(index);
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void RemoveAt(int index) { DatumRecords.RemoveAt(m_document, m_rec, index); }
     }
 
     sealed partial class AdkEnumerationAttributeDatumEnumerator
@@ -683,56 +575,21 @@ namespace Dravarel.AdkImp
 
         public override double this[int index]
         {
-            get
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                return fromStored(values[index]);
-            }
-            set
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                values[index] = toStored(value);
-                DatumRecords.Store(m_document, m_rec, values);
-            }
+            get { return DatumRecords.Get(m_document, m_rec, index, fromStored); }
+            set { DatumRecords.Set(m_document, m_rec, index, toStored(value)); }
         }
 
-        public override int Add(double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            values.Add(toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-            return values.Count - 1;
-        }
+        public override int Add(double value) { return DatumRecords.Add(m_document, m_rec, toStored(value)); }
 
         public override void Clear() { DatumRecords.Store(m_document, m_rec, new List<double>()); }
 
         public override bool Contains(double value) { return IndexOf(value) >= 0; }
 
-        public override void CopyTo(Array array, int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                array.SetValue(fromStored(values[i]), index + i);
-        }
+        public override void CopyTo(Array array, int index) { DatumRecords.CopyTo(m_document, m_rec, array, index, fromStored); }
 
-        public override int IndexOf(double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                if (fromStored(values[i]) == value)
-                    return i;
-            return -1;
-        }
+        public override int IndexOf(double value) { return DatumRecords.IndexOf(m_document, m_rec, stored => fromStored(stored) == value); }
 
-        public override void Insert(int index, double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count + 1);
-            values.Insert(index, toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void Insert(int index, double value) { DatumRecords.Insert(m_document, m_rec, index, toStored(value)); }
 
         public override void Remove(double value)
         {
@@ -741,13 +598,7 @@ namespace Dravarel.AdkImp
                 RemoveAt(i);
         }
 
-        public override void RemoveAt(int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count);
-            values.RemoveAt(index);
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void RemoveAt(int index) { DatumRecords.RemoveAt(m_document, m_rec, index); }
     }
 
     sealed partial class AdkLengthAttributeDatumEnumerator
@@ -821,56 +672,21 @@ namespace Dravarel.AdkImp
 
         public override double this[int index]
         {
-            get
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                return fromStored(values[index]);
-            }
-            set
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                values[index] = toStored(value);
-                DatumRecords.Store(m_document, m_rec, values);
-            }
+            get { return DatumRecords.Get(m_document, m_rec, index, fromStored); }
+            set { DatumRecords.Set(m_document, m_rec, index, toStored(value)); }
         }
 
-        public override int Add(double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            values.Add(toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-            return values.Count - 1;
-        }
+        public override int Add(double value) { return DatumRecords.Add(m_document, m_rec, toStored(value)); }
 
         public override void Clear() { DatumRecords.Store(m_document, m_rec, new List<double>()); }
 
         public override bool Contains(double value) { return IndexOf(value) >= 0; }
 
-        public override void CopyTo(Array array, int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                array.SetValue(fromStored(values[i]), index + i);
-        }
+        public override void CopyTo(Array array, int index) { DatumRecords.CopyTo(m_document, m_rec, array, index, fromStored); }
 
-        public override int IndexOf(double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                if (fromStored(values[i]) == value)
-                    return i;
-            return -1;
-        }
+        public override int IndexOf(double value) { return DatumRecords.IndexOf(m_document, m_rec, stored => fromStored(stored) == value); }
 
-        public override void Insert(int index, double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count + 1);
-            values.Insert(index, toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void Insert(int index, double value) { DatumRecords.Insert(m_document, m_rec, index, toStored(value)); }
 
         public override void Remove(double value)
         {
@@ -879,13 +695,7 @@ namespace Dravarel.AdkImp
                 RemoveAt(i);
         }
 
-        public override void RemoveAt(int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count);
-            values.RemoveAt(index);
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void RemoveAt(int index) { DatumRecords.RemoveAt(m_document, m_rec, index); }
     }
 
     sealed partial class AdkAreaAttributeDatumEnumerator
@@ -959,56 +769,21 @@ namespace Dravarel.AdkImp
 
         public override double this[int index]
         {
-            get
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                return fromStored(values[index]);
-            }
-            set
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                values[index] = toStored(value);
-                DatumRecords.Store(m_document, m_rec, values);
-            }
+            get { return DatumRecords.Get(m_document, m_rec, index, fromStored); }
+            set { DatumRecords.Set(m_document, m_rec, index, toStored(value)); }
         }
 
-        public override int Add(double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            values.Add(toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-            return values.Count - 1;
-        }
+        public override int Add(double value) { return DatumRecords.Add(m_document, m_rec, toStored(value)); }
 
         public override void Clear() { DatumRecords.Store(m_document, m_rec, new List<double>()); }
 
         public override bool Contains(double value) { return IndexOf(value) >= 0; }
 
-        public override void CopyTo(Array array, int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                array.SetValue(fromStored(values[i]), index + i);
-        }
+        public override void CopyTo(Array array, int index) { DatumRecords.CopyTo(m_document, m_rec, array, index, fromStored); }
 
-        public override int IndexOf(double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                if (fromStored(values[i]) == value)
-                    return i;
-            return -1;
-        }
+        public override int IndexOf(double value) { return DatumRecords.IndexOf(m_document, m_rec, stored => fromStored(stored) == value); }
 
-        public override void Insert(int index, double value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count + 1);
-            values.Insert(index, toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void Insert(int index, double value) { DatumRecords.Insert(m_document, m_rec, index, toStored(value)); }
 
         public override void Remove(double value)
         {
@@ -1017,13 +792,7 @@ namespace Dravarel.AdkImp
                 RemoveAt(i);
         }
 
-        public override void RemoveAt(int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count);
-            values.RemoveAt(index);
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void RemoveAt(int index) { DatumRecords.RemoveAt(m_document, m_rec, index); }
     }
 
     sealed partial class AdkVolumeAttributeDatumEnumerator
@@ -1097,56 +866,21 @@ namespace Dravarel.AdkImp
 
         public override DateTime this[int index]
         {
-            get
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                return fromStored(values[index]);
-            }
-            set
-            {
-                List<double> values = DatumRecords.Values(m_document, m_rec);
-                DatumRecords.Check(index, values.Count);
-                values[index] = toStored(value);
-                DatumRecords.Store(m_document, m_rec, values);
-            }
+            get { return DatumRecords.Get(m_document, m_rec, index, fromStored); }
+            set { DatumRecords.Set(m_document, m_rec, index, toStored(value)); }
         }
 
-        public override int Add(DateTime value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            values.Add(toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-            return values.Count - 1;
-        }
+        public override int Add(DateTime value) { return DatumRecords.Add(m_document, m_rec, toStored(value)); }
 
         public override void Clear() { DatumRecords.Store(m_document, m_rec, new List<double>()); }
 
         public override bool Contains(DateTime value) { return IndexOf(value) >= 0; }
 
-        public override void CopyTo(Array array, int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                array.SetValue(fromStored(values[i]), index + i);
-        }
+        public override void CopyTo(Array array, int index) { DatumRecords.CopyTo(m_document, m_rec, array, index, fromStored); }
 
-        public override int IndexOf(DateTime value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            for (int i = 0; i < values.Count; i++)
-                if (fromStored(values[i]) == value)
-                    return i;
-            return -1;
-        }
+        public override int IndexOf(DateTime value) { return DatumRecords.IndexOf(m_document, m_rec, stored => fromStored(stored) == value); }
 
-        public override void Insert(int index, DateTime value)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count + 1);
-            values.Insert(index, toStored(value));
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void Insert(int index, DateTime value) { DatumRecords.Insert(m_document, m_rec, index, toStored(value)); }
 
         public override void Remove(DateTime value)
         {
@@ -1155,13 +889,7 @@ namespace Dravarel.AdkImp
                 RemoveAt(i);
         }
 
-        public override void RemoveAt(int index)
-        {
-            List<double> values = DatumRecords.Values(m_document, m_rec);
-            DatumRecords.Check(index, values.Count);
-            values.RemoveAt(index);
-            DatumRecords.Store(m_document, m_rec, values);
-        }
+        public override void RemoveAt(int index) { DatumRecords.RemoveAt(m_document, m_rec, index); }
     }
 
     sealed partial class AdkDateAttributeDatumEnumerator
