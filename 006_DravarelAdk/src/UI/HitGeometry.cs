@@ -75,7 +75,8 @@ namespace Dravarel.Adk.UI {
         Origin_point = Position,
         Element = LinePrimitive,
         Element_valid = Primitive,
-        Element_direction = LineSegmentNumber,
+        // The wall line's direction at a link is read from its segment and the distance along it.
+        Element_direction = LineSegmentPosition,
         Element_x = LineSegmentPosition,
         Link = unchecked((int)0x80000000),
         Link_start = Link | Position,
