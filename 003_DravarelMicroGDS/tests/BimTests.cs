@@ -86,6 +86,22 @@ namespace Dravarel.MicroGDS.Tests {
     }
 
     [Fact]
+    public void DoorPlacedInAWallIsFittedToItsFullThickness() {
+      PlainObj w = wall(), door = PlainObj.Create(layer, null, "IfcDoor");
+      door.Axes = new Axes(new Point(1000, 0, 0));
+      store(door, AttVal.Length("IfcDoorLiningProperties#LiningThickness", 40));
+      var doorClass = new Door();
+      doorClass.OnPlaced(objHit(door, door.Axes.Origin), objHit(w, door.Axes.Origin));
+      doorClass.OnEdit(door, door);
+      Hit inserted = ((LinkAttributeDatum)door.AttributeData["*IOIInsertedIn"])[0];
+      Assert.Equal(1000 / 6000.0, inserted.LineSegmentDistanceAlong, 9);
+      Extent cutter = door.GetPrimitives<ClumpPrimitive>().Single(c => c.AttributeData["*IOICutter"] != null).Extent;
+      Assert.Equal(new[] { -100, 350.0 }, new[] { cutter.Lo.Y, cutter.Hi.Y });
+      Extent lining = door.GetPrimitives<ClumpPrimitive>().First().Extent;
+      Assert.Equal(250, lining.Hi.Y - lining.Lo.Y, 6);
+    }
+
+    [Fact]
     public void WindowGetsItsCutterAndAChangedBaseHeightConstrainsIt() {
       PlainObj before = PlainObj.Create(layer, null, "IfcWindow"), window = PlainObj.Create(layer, null, "IfcWindow");
       store(before, AttVal.Length("IfcOpening#MGDSBaseHeight", 0));
@@ -110,6 +126,14 @@ namespace Dravarel.MicroGDS.Tests {
     }
 
     [Fact]
+    public void UserOpeningAcceptsOnlyAHitWithAPoint() {
+      PlainObj w = wall();
+      Hit onLayer = new Hit(layer.Document, HitGeometry.Layer, SnapType.Fixed, default(Point), default(Arc), layer, null, null, 0, 0, Justification.CenterCenter);
+      Assert.Equal(HitGeometry.ALLOWED, new UserOpening().OnPlacing(objHit(w, new Point(2500, 0, 0))));
+      Assert.Equal(HitGeometry.ALLOWED_REJECT, new UserOpening().OnPlacing(onLayer));
+    }
+
+    [Fact]
     public void DetailViewCutsAtTheWindowsSectionHeight() {
       PlainObj w = wall();
       Dravarel.Adk.Window plan = Dravarel.Adk.Window.Create(layer.Document, "Plan");
@@ -121,6 +145,50 @@ namespace Dravarel.MicroGDS.Tests {
       Assert.Equal(-1, cut.Normal.Z, 9);
       Assert.Equal(1500, cut.Project(new Point(0, 0, 0)).Z, 6);
       Assert.Equal(View.ProjectionType.PARALLEL, v.ViewType);
+    }
+
+    Dravarel.Adk.Window plan() {
+      Dravarel.Adk.Window p = Dravarel.Adk.Window.Create(layer.Document, "Plan");
+      Phase.Create(p, null, layer.LinkNumber, PhaseStatus.Editable);
+      return p;
+    }
+
+    View init(SimpleView kind) {
+      View v = new View();
+      v.DrawingStyle = kind.GetType().Name;
+      kind.OnEdit(plan(), new View(), ref v);
+      return v;
+    }
+
+    [Fact]
+    public void ElevationViewLooksAlongTheWindowsY() {
+      wall();
+      View v = init(new ElevationView());
+      Assert.Equal(View.ProjectionType.PARALLEL, v.ViewType);
+      Assert.Equal(1, (v.Look - v.Eye).Unit.Y, 9);
+      Assert.Null(v.GetClip());
+    }
+
+    [Fact]
+    public void PerspectiveViewLooksAtTheMiddleOfTheWindowsExtent() {
+      wall();
+      View v = init(new PerspectiveView());
+      Assert.Equal(View.ProjectionType.PERSPECTIVE, v.ViewType);
+      Assert.Equal(new[] { 3000, 125, 1350.0 }, new[] { v.Look.X, v.Look.Y, v.Look.Z });
+    }
+
+    [Fact]
+    public void SelectingTheSoleWallMarksItsAxisInTheViewer() {
+      PlainObj w = wall();
+      using (var form = new System.Windows.Forms.Form()) {
+        var viewer = new Dravarel.Adk.UI.Controls.Viewer();
+        form.Controls.Add(viewer);
+        viewer.Window = plan();
+        var selection = new Dravarel.Adk.Selection(layer.Document);
+        selection.Add(w);
+        new GAView().OnSelectionChanged(viewer, selection);
+        Assert.Equal(w.GetPrimitives<LinePrimitive>().Single().LinkNumber, viewer.ExtraData.GetPrimitives<Primitive>().Single().LinkNumber);
+      }
     }
   }
 }
