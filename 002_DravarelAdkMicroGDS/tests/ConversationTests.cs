@@ -47,5 +47,18 @@ namespace Dravarel.Adk.MicroGDS.Tests {
         Assert.Null(host.CurrentDocument.SetLinestyleName);
       }
     }
+
+    [Fact]
+    public void CurrentDocumentOfADrawingClosedAndOpenedAgainUnderItsNameIsTheOpenOne() {
+      Dravarel.MgdsImp.Session.SetHost();
+      Session host = Session.Host;
+      using (new Conversation(host)) {
+        Dravarel.Adk.Document.Create(host, "first");
+        host.CurrentDocument.Close();
+        Dravarel.Adk.Document.Create(host, "first");
+        new Dravarel.MgdsImp.HostCommand().PurgeClosedDocuments();
+        Assert.Equal("first", host.CurrentDocument.Name);
+      }
+    }
   }
 }

@@ -13,7 +13,7 @@ namespace Dravarel.MgdsImp {
   /// calls go to the application's document, and the current settings for new content are kept here.
   /// </summary>
   internal class MgdsDocument : Dravarel.Adk.MicroGDS.IDocumentHelper {
-    readonly Dravarel.Adk.Document application;
+    internal readonly Dravarel.Adk.Document application;
     readonly Dravarel.Adk.Internal.IDocumentHelper grin;
     Dravarel.Adk.Selection selection;
 

@@ -85,9 +85,9 @@ namespace Dravarel.MgdsImp {
           return null;
         }
         Document mine;
-        if (!documents.TryGetValue(active.Name, out mine)) {
+        if (!documents.TryGetValue(active.Name, out mine) || ((MgdsDocument)mine.Implementation).application != active) {
           mine = new Document(new MgdsDocument(active));
-          documents.Add(active.Name, mine);
+          documents[active.Name] = mine;
         }
         return mine;
       }
@@ -122,7 +122,7 @@ namespace Dravarel.MgdsImp {
       foreach (KeyValuePair<string, Document> entry in new List<KeyValuePair<string, Document>>(documents)) {
         bool open = false;
         foreach (Dravarel.Adk.Document d in application.Documents) {
-          open |= string.Equals(d.Name, entry.Key, StringComparison.OrdinalIgnoreCase);
+          open |= d == ((MgdsDocument)entry.Value.Implementation).application;
         }
         if (!open) {
           documents.Remove(entry.Key);
