@@ -112,8 +112,8 @@ namespace Dravarel.Adk.MicroGDS {
         ///  Introduced in version 11.1.38
         /// </version>
         public void ReleaseMutex () {
-            // The Session implementation does the actual release; a Mutex can only be released by
-            // the thread that acquired it.
+            // The Session implementation does the actual release, from whichever thread closes the
+            // conversation (a Conversation's finaliser's too), so it cannot be a Mutex's own release.
             this.session.ReleaseMutex ();
         }
     }

@@ -1,3 +1,4 @@
+using System;
 using System.Threading;
 using Xunit;
 
@@ -28,6 +29,15 @@ namespace Dravarel.Adk.MicroGDS.Tests {
       Assert.True(otherSessionCanConverse());
       // A second Dispose must not release the mutex again.
       c.Dispose();
+    }
+
+    [Fact]
+    public void AForgottenConversationIsClosedByTheCollector() {
+      Dravarel.MgdsImp.Session.SetHost();
+      new Action(() => new Conversation(Session.Host))();
+      GC.Collect();
+      GC.WaitForPendingFinalizers();
+      Assert.True(otherSessionCanConverse());
     }
 
     [Fact]

@@ -13,22 +13,40 @@ using Document = Dravarel.Adk.MicroGDS.Document;
 namespace Dravarel.MgdsImp {
   /// <summary>
   /// The concrete MicroGDS session of one AppDomain that MicroGDSHost starts: conversations are
-  /// serialised by the CAD program's session mutex, and the session-global features are those of
+  /// serialised by the CAD program's session semaphore, and the session-global features are those of
   /// the application session it runs over.
   /// </summary>
   public class Session : Dravarel.Adk.MicroGDS.Session, ISessionHelper, IDocumentOwner {
     readonly ISessionHelper application;
-    readonly Mutex mutex;
+    readonly Semaphore mutex;
     readonly ConversationController controller;
+    // the thread holding the semaphore through this session, and how many conversations it nests
+    Thread owner;
+    int depth;
     // filename:document mapping of this domain; see IDocumentOwner.updateDocumentList
     readonly Dictionary<string, Document> documents = new Dictionary<string, Document>(StringComparer.OrdinalIgnoreCase);
 
     /// <param name="application">the CAD program's session (documents, folders, caches)</param>
     internal Session(ISessionHelper application) {
       this.application = application;
-      // One mutex per CAD process, shared by the sessions of all its domains.
-      this.mutex = new Mutex(false, "MicroGDS session " + Process.GetCurrentProcess().Id);
-      this.controller = new ConversationController(this.mutex.SafeWaitHandle, this);
+      // One semaphore per CAD process, shared by the sessions of all its domains: unlike a mutex it
+      // may be released from any thread, as a Conversation's finaliser does.
+      this.mutex = new Semaphore(1, 1, "MicroGDS session " + Process.GetCurrentProcess().Id);
+      this.controller = new Controller(this.mutex.SafeWaitHandle, this);
+    }
+
+    // Waits for the semaphore, at once for the thread already holding it (a nested conversation).
+    class Controller : ConversationController {
+      readonly Session session;
+      internal Controller(Microsoft.Win32.SafeHandles.SafeWaitHandle h, Session s) : base(h, s) { session = s; }
+      public override bool WaitOne(int millisecondsTimeout, bool exitContext) {
+        if (session.owner != Thread.CurrentThread && !base.WaitOne(millisecondsTimeout, exitContext)) {
+          return false;
+        }
+        session.owner = Thread.CurrentThread;
+        session.depth++;
+        return true;
+      }
     }
 
     /// <summary>
@@ -93,7 +111,7 @@ namespace Dravarel.MgdsImp {
       }
     }
 
-    // The mutex, held by the controller, is all the CAD program's side of a conversation needs.
+    // The semaphore, held through the controller, is all the CAD program's side of a conversation needs.
     protected internal override void StartConversation() {
     }
 
@@ -101,7 +119,10 @@ namespace Dravarel.MgdsImp {
     }
 
     protected internal override void ReleaseMutex() {
-      mutex.ReleaseMutex();
+      if (--depth == 0) {
+        owner = null;
+        mutex.Release();
+      }
     }
 
     // Documents are opened and created by the application, as are ADK applications' own documents.
