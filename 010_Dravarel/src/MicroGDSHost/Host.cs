@@ -226,15 +226,13 @@ namespace Dravarel.MicroGDSHost {
 				}
 
 				// Third, have a go at unloading all started AppDomains.
-				foreach (HostedThingy app in new List<HostedThingy>(startedApplications.Values)) {
+				foreach (KeyValuePair<int, HostedThingy> app in new List<KeyValuePair<int, HostedThingy>>(startedApplications)) {
 					try {
-						// The id is read before Unload because the domain cannot be queried
-						// afterwards.
-						int applicationId = app.domain.Id;
-						AppDomain.Unload(app.domain);
+						// The key is the domain's id: an unloaded domain cannot be queried for it.
+						AppDomain.Unload(app.Value.domain);
 						// An entry is removed only after its domain unloads, so abandoned domains
 						// stay recorded.
-						startedApplications.Remove(applicationId);
+						startedApplications.Remove(app.Key);
 					}
 					catch (CannotUnloadAppDomainException) {
 						// Thrown by any thread not aborted which is busy running unmanaged code.
@@ -244,6 +242,8 @@ namespace Dravarel.MicroGDSHost {
 					}
 					catch (AppDomainUnloadedException) {
 						// Being thrown instead of CannotUnloadAppDomainException in some (not obviously repeatable) circumstances.
+						// Thrown for a program's domain its own thread unloaded, leaving its entry here.
+						startedApplications.Remove(app.Key);
 					}
 				}
 
