@@ -39,7 +39,7 @@ namespace Dravarel.MicroGDSHost.Tests {
         Thread.Sleep(100);
       }
       Assert.NotEqual(0, domain);
-      Assert.Equal("domain HostedApp, session Dravarel.MgdsImp.Session, arguments [a b|c]", File.ReadAllText(output));
+      Assert.Equal("domain HostedApp, session Dravarel.MgdsImp.Session, arguments [a b|c]; conversation: current document HostedApp, layer Plan, line style Dashed", File.ReadAllText(output));
     }
 
     [Fact]
@@ -70,6 +70,18 @@ namespace Dravarel.MicroGDSHost.Tests {
       Assert.Equal(0, call("ExitInstance", ""));
       var started = (IDictionary)host.GetField("startedApplications", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
       Assert.Empty(started);
+    }
+
+    [Fact]
+    public void ExitInstanceLeavesNoEntryOfAProgramItEnded() {
+      // The program waits for its conversation while the CAD program holds the session.
+      Dravarel.MgdsImp.Session.SetHost();
+      using (new Dravarel.Adk.MicroGDS.Conversation(Dravarel.Adk.MicroGDS.Session.Host)) {
+        call("StartApplication", "\"" + Path.Combine(here, "app", "HostedApp.exe") + "\" \"" + Path.Combine(here, "ended.txt") + "\"");
+        Thread.Sleep(500);
+        Assert.Equal(0, call("ExitInstance", ""));
+      }
+      Assert.Empty((IDictionary)host.GetField("startedApplications", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null));
     }
 
     [Fact]
