@@ -1,3 +1,4 @@
+using System;
 using System.Threading;
 using Xunit;
 
@@ -31,6 +32,15 @@ namespace Dravarel.Adk.MicroGDS.Tests {
     }
 
     [Fact]
+    public void AForgottenConversationIsClosedByTheCollector() {
+      Dravarel.MgdsImp.Session.SetHost();
+      new Action(() => new Conversation(Session.Host))();
+      GC.Collect();
+      GC.WaitForPendingFinalizers();
+      Assert.True(otherSessionCanConverse());
+    }
+
+    [Fact]
     public void CurrentDocumentIsTheLastOpenedAndKeepsItsSettingsUntilClosed() {
       Dravarel.MgdsImp.Session.SetHost();
       Session host = Session.Host;
@@ -45,6 +55,19 @@ namespace Dravarel.Adk.MicroGDS.Tests {
         new Dravarel.MgdsImp.HostCommand().PurgeClosedDocuments();
         Assert.Equal("first", host.CurrentDocument.Name);
         Assert.Null(host.CurrentDocument.SetLinestyleName);
+      }
+    }
+
+    [Fact]
+    public void CurrentDocumentOfADrawingClosedAndOpenedAgainUnderItsNameIsTheOpenOne() {
+      Dravarel.MgdsImp.Session.SetHost();
+      Session host = Session.Host;
+      using (new Conversation(host)) {
+        Dravarel.Adk.Document.Create(host, "first");
+        host.CurrentDocument.Close();
+        Dravarel.Adk.Document.Create(host, "first");
+        new Dravarel.MgdsImp.HostCommand().PurgeClosedDocuments();
+        Assert.Equal("first", host.CurrentDocument.Name);
       }
     }
   }
