@@ -2,18 +2,20 @@ using System;
 using System.Collections.Generic;
 using Dravarel.Adk;
 using Dravarel.Adk.Internal;
+using AdkKernel;
 
 namespace Dravarel.AdkImp
 {
 	/// <summary>
 	/// The session's global functions over the kernel stand-in. Areas and volumes are measured from
-	/// the faces; the kernel has no solid booleans, so solids are joined, cut, sliced or clash-checked
-	/// only where their extents keep them apart (or a plane leaves them whole), and an overlap that
-	/// needs real cutting is refused with NotSupportedException.
+	/// the faces; solids that overlap are joined, cut or sliced by the kernel's solid booleans, those
+	/// whose extents keep them apart (or a plane leaves whole) here. The kernel has no sections or
+	/// clash checks, so a section or clash check that needs real cutting is refused with
+	/// NotSupportedException.
 	/// </summary>
 	internal sealed class AdkGlobals : IGlobals
 	{
-		const string NoBooleans = "The kernel stand-in has no solid booleans for overlapping solids";
+		const string NoBooleans = "The kernel stand-in has no sections or clash checks of overlapping solids";
 
 		/// <summary>1 to 64 characters, none a control character or one of \ / : * ? " &lt; &gt; | %.</summary>
 		public bool ValidName(string name)
@@ -85,23 +87,66 @@ namespace Dravarel.AdkImp
 			return six / 6;
 		}
 
+		/// <summary>The faces as the kernel's solid booleans take them: loops of x, y, z, outer first.</summary>
+		static List<SolidFace> faces(Polyface pf)
+		{
+			var faces = new List<SolidFace>();
+			foreach (Face face in pf.Faces)
+			{
+				var f = new SolidFace { Material = face.MaterialName };
+				var loops = new List<Loop> { face };
+				foreach (Hole hole in face.Holes) loops.Add(hole);
+				foreach (Loop loop in loops) f.Loops.Add(points(loop).ConvertAll(p => new[] { p.X, p.Y, p.Z }));
+				faces.Add(f);
+			}
+			return faces;
+		}
+
+		/// <summary>The kernel's faces as a polyface: one vertex for each of its points, one edge
+		/// for two faces that run along it in opposite directions.</summary>
+		static Polyface polyface(List<SolidFace> faces)
+		{
+			var pf = new Polyface();
+			var vertices = new Dictionary<double[], Vertex>();
+			var edges = new Dictionary<Tuple<Vertex, Vertex>, Edge>();
+			Vertex vertex(double[] p)
+			{
+				if (!vertices.TryGetValue(p, out Vertex v)) vertices[p] = v = pf.Vertices.Add(new Point(p[0], p[1], p[2]));
+				return v;
+			}
+			foreach (SolidFace f in faces)
+			{
+				var boundary = new List<Edge>();
+				List<double[]> ps = f.Loops[0];
+				for (int i = 0; i < ps.Count; i++)
+				{
+					Vertex a = vertex(ps[i]), b = vertex(ps[(i + 1) % ps.Count]);
+					if (edges.TryGetValue(Tuple.Create(b, a), out Edge e) && e.Right == null) e = e.Reversed;
+					else edges[Tuple.Create(a, b)] = e = pf.Edges.Add(a, b, false);
+					boundary.Add(e);
+				}
+				pf.Faces.Add(boundary).MaterialName = f.Material;
+			}
+			return pf;
+		}
+
 		static bool apart(Polyface a, Polyface b) { return a.Vertices.Count == 0 || b.Vertices.Count == 0 || !a.Extent.Overlaps(b.Extent); }
 
 		public Polyface Add(Polyface a, Polyface b)
 		{
-			if (!apart(a, b)) throw new NotSupportedException(NoBooleans);
+			if (!apart(a, b)) return polyface(Solids.Add(faces(a), faces(b)));
 			return Polyface.Combine(a, b);
 		}
 
 		public Polyface Subtract(Polyface a, Polyface b)
 		{
-			if (!apart(a, b)) throw new NotSupportedException(NoBooleans);
+			if (!apart(a, b)) return polyface(Solids.Subtract(faces(a), faces(b)));
 			return a.Clone();
 		}
 
 		public Polyface Intersect(Polyface a, Polyface b)
 		{
-			if (!apart(a, b)) throw new NotSupportedException(NoBooleans);
+			if (!apart(a, b)) return polyface(Solids.Intersect(faces(a), faces(b)));
 			return new Polyface();
 		}
 
@@ -121,7 +166,12 @@ namespace Dravarel.AdkImp
 		public SlicedPair Slice(Polyface pf, Plane pl, string sectionMat)
 		{
 			int s = side(pf, pl);
-			if (s == 0) throw new NotSupportedException(NoBooleans);
+			if (s == 0)
+			{
+				List<SolidFace>[] halves = Solids.Slice(faces(pf), new[] { pl.Normal.X, pl.Normal.Y, pl.Normal.Z },
+					new[] { pl.PointOnPlane.X, pl.PointOnPlane.Y, pl.PointOnPlane.Z }, sectionMat);
+				return new SlicedPair { Above = polyface(halves[0]), Below = polyface(halves[1]) };
+			}
 			return s > 0 ? new SlicedPair { Above = pf.Clone(), Below = new Polyface() } : new SlicedPair { Above = new Polyface(), Below = pf.Clone() };
 		}
 
