@@ -28,8 +28,7 @@ namespace BimExample {
       new Hit(obj.Document, HitGeometry.Obj | HitGeometry.Position, SnapType.Fixed, at, default(Arc), obj.Layer, obj, null, 0, 0, Justification.CenterCenter);
 
     // What the CAD program does when 'what' is placed on 'where': both classes hear of it, and the
-    // placed object is edited again. (Editing the wall again would cut the openings' cutters out of
-    // its solids: solid booleans the kernel stand-in does not have.)
+    // placed object is edited again.
     static void place(PlainObj what, IIntelligentObject whatClass, PlainObj where, IIntelligentObject whereClass) {
       Hit whatHit = objHit(what, what.Axes.Origin), whereHit = objHit(where, what.Axes.Origin);
       whatClass.OnPlaced(whatHit, whereHit);
@@ -115,6 +114,8 @@ namespace BimExample {
         Console.WriteLine("  {0} {1}: *IOICutter {2}, *IOIRepresentations {3}", p is ClumpPrimitive ? "clump" : "line", span(p),
           (p.AttributeData["*IOICutter"] as TextAttributeDatum)?.Text ?? "-", (p.AttributeData["*IOIRepresentations"] as TextAttributeDatum)?.Text ?? "-");
       }
+      // The wall edited again: its openings' cutters are cut out of each leaf.
+      wallClass.OnEdit(wall, wall);
       report("wall with openings", wall);
 
       // A 200 concrete slab under a 6 m x 4 m outline.

@@ -102,6 +102,21 @@ namespace Dravarel.MicroGDS.Tests {
     }
 
     [Fact]
+    public void WallEditedWithADoorPlacedInItLosesTheDoorsShareOfEachLeaf() {
+      PlainObj w = wall(), door = PlainObj.Create(layer, null, "IfcDoor");
+      door.Axes = new Axes(new Point(1000, 0, 0));
+      var doorClass = new Door();
+      var wallClass = new WallStandardCase();
+      Hit what = objHit(door, door.Axes.Origin), where = objHit(w, door.Axes.Origin);
+      doorClass.OnPlaced(what, where);
+      wallClass.OnOtherPlaced(where, what);
+      doorClass.OnEdit(door, door);
+      wallClass.OnEdit(w, w);
+      // Each 6000 x 2700 x 100 leaf less the door's 1000 x 2250 opening through it.
+      Assert.Equal(new[] { 1.395e9, 1.395e9 }, w.GetPrimitives<ClumpPrimitive>().Select(c => System.Math.Round(c.Volume())));
+    }
+
+    [Fact]
     public void WindowGetsItsCutterAndAChangedBaseHeightConstrainsIt() {
       PlainObj before = PlainObj.Create(layer, null, "IfcWindow"), window = PlainObj.Create(layer, null, "IfcWindow");
       store(before, AttVal.Length("IfcOpening#MGDSBaseHeight", 0));
