@@ -97,6 +97,13 @@ Public Class CameraTests
     End Sub
 
     <Fact>
+    Public Sub AtStartTheListHoldsTheCamerasAlreadyOnTheCameraLayer()
+        Dim d = Plan & "phase 2 5 4 1 Cams" & vbLf & "layer 5 Cams" & vbLf & "att L*Camera 3" & vbLf & "object 1 North View:" & vbLf & "object 2 Camera2:" & vbLf
+        Assert.Contains("tbar Camera cameraList 1 -1 \nNorth View\nCamera2", Run(d))
+        Assert.Contains("tbar Camera cameraList 1 -1 \nNorth View\nCamera2\nCamera3", Run(d, {""})) 'Form1 still runs: one save more
+    End Sub
+
+    <Fact>
     Public Sub ACancelledNameSavesNothing()
         Dim d = Run(Plan & "phase 2 5 4 1 Cams" & vbLf & "layer 5 Cams" & vbLf & "att L*Camera 4" & vbLf, New String() {Nothing})
         Assert.Equal({"Save Camera As|Camera4"}, asked)

@@ -262,6 +262,30 @@ int CadCreateObjectW(const wch *name, const Vec *pos)
     return 1;
 }
 int CadCurObjNameW(const wch *name) { NEED(O(), "object", 0) setstr(&O()->name, u8(name)); return 1; }
+int CadGetCurObjNameWF(wch *b, int max) { NEED(O(), "object", 0) return put16(b, max, O()->name); }
+
+/* an object scan of one layer: each object whose name matches the wildcard becomes current in
+ * turn, in the layer's order; scanE and the extent (mode, lo, hi) are not looked at */
+static int oscan_lay, oscan_i;
+static char *oscan_wild;
+int CadObjectNext(void)
+{
+    CONV(0)
+    Layer *l = dwg_layer(D, oscan_lay);
+    for (; l && oscan_i < l->no; oscan_i++)
+        if (wild(oscan_wild, l->objs[oscan_i].name)) {
+            cur_lay = oscan_lay; cur_obj = l->objs[oscan_i++].link; cur_prim = O()->np - 1;
+            return 1;
+        }
+    return 0;
+}
+int CadObjectScanLayerW(int llink, const wch *scanE, const wch *w, int mode, const Vec *lo, const Vec *hi)
+{
+    CONV(0)
+    if (!dwg_layer(D, llink)) return fail(E_NOTFOUND, "CadObjectScanLayerW: no layer %d", llink);
+    oscan_lay = llink; oscan_i = 0; setstr(&oscan_wild, u8(w));
+    return CadObjectNext();
+}
 
 int CadCurObjMove(int copy, const Vec *from, const Vec *to, double scale, double rotation)
 {
