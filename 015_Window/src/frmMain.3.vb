@@ -182,13 +182,12 @@ subexit:
             Grid1.Row = 1
             Grid1.Text = ""
             Grid1.Row = 2
-            ' Row 2 of the total column is the current cell when ChangeTotal runs.
-            ChangeTotal()
-            Grid1.ColAlignment(shtWinNo + 1) = 2
-
             Call Cad.GetAttVal("R*HD", HoudateD)
 
             Houdate.Text = HoudateD
+            ' Row 2 of the total column is the current cell when ChangeTotal runs.
+            ChangeTotal()
+            Grid1.ColAlignment(shtWinNo + 1) = 2
 
         Else
             Grid1.Col = 1

@@ -37,9 +37,8 @@ Partial Friend Class frmMain
 			Grid1.Col = nLoop
 			
             PrintLine(iChaFile, "Window Type" & Trim(Str(nLoop)) & "=" & Grid1.Text)
-			' Whether hinge lines are written depends on strWindName, the type currently selected,
-			' and the check applies to every column alike.
-			If strWindName = "片開" Then
+			' A hinge line is written for each column whose own type (row 1, current here) is 片開.
+			If Grid1.Text = "片開" Then
                 PrintLine(iChaFile, "Hinge Position" & Trim(Str(nLoop)) & "=" & strOpenList(nLoop))
 			End If
 			

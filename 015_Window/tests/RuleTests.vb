@@ -67,6 +67,25 @@ Partial Public Class WindowTests
     End Sub
 
     <Fact>
+    Public Sub ReadTotalsTheUnitsWithThePickedWindowsMullion()
+        Run(Sub()
+                Dim f = Start(Plan, "point 0 0", "point 100 0", "point 40 0", "point 0 2000", "point 100 2000")
+                Try
+                    Ganged(f, 3, "800")
+                    Leave(f, "Houdate", "50")
+                    f.ToCad.PerformClick()
+                    Leave(f, "Houdate", "70")
+                    f.FromCad.PerformClick()
+                    Assert.Equal({"50", "2500"}, {f.Houdate.Text, Cell(f, 4, 2)})
+                    f.ToCad.PerformClick()   ' drawn again as read
+                    Assert.Equal(2, Drawing().Split(CChar(vbLf)).Count(Function(l) l = "att R*WW 2500"))
+                Finally
+                    f.Close()
+                End Try
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub ReadRefusesAnObjectWithoutWindowData()
         Dim wall = "object 1 壁" & vbLf & "prim 実線01" & vbLf & "pt 0 0 0" & vbLf & "pt 900 0 0" & vbLf
         Run(Sub()
@@ -112,6 +131,24 @@ Partial Public Class WindowTests
                                   "Hinge Position1=左", "Window Width1=850", "Window Height=1000", "Jamb Width=60"},
                                  File.ReadAllLines(dlg.FileName))
                     Assert.Empty(dlg.Messages)
+                Finally
+                    f.Close()
+                End Try
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SaveKeepsTheHingeOfAColumnNotSelected()
+        Run(Sub()
+                Dim f = Start(Plan)
+                Try
+                    dlg.FileName = Path.Combine(dir, "set.mwn")
+                    Ganged(f, 3, "800")
+                    PickColumn(f, 1) : NextType(f, 4) : f._OPenType_0.Checked = True   ' 片開, left hinge
+                    PickColumn(f, 2) : NextType(f, 1)                                   ' 回転, selected
+                    f.mnuSaveAs_Click(Nothing, EventArgs.Empty)
+                    f.mnuOpen_Click(Nothing, EventArgs.Empty)
+                    Assert.Equal({"片開", "左"}, {Cell(f, 1, 1), CType(Field(f, "strOpenList"), String())(1)})
                 Finally
                     f.Close()
                 End Try
