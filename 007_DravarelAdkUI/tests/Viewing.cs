@@ -64,6 +64,11 @@ namespace Dravarel.Adk.UI.Tests
 		{
 			Point d = viewer.ToDisplay( model );
 			MouseEventArgs e = new MouseEventArgs( MouseButtons.Left, 1, (int)Math.Round( d.X ), (int)Math.Round( d.Y ), 0 );
+			// the pointer moves there first: a click takes the snap its hover found
+			raise( viewer, "OnMouseMove", e );
+			DateTime hovered = DateTime.Now.AddMilliseconds( 200 );
+			while( DateTime.Now < hovered )
+				Application.DoEvents();
 			raise( viewer, "OnMouseDown", e );
 			raise( viewer, "OnMouseUp", e );
 			// past the double-click wait, so the next press is a new click
@@ -160,6 +165,11 @@ namespace Dravarel.Adk.UI.Tests
 			processor.SnapFailed += delegate( object s, SnapFailedEventArgs e ) { e.Handled = true; };
 			viewer.CommandProcessor = processor;
 			ZoomExtentToolbarButton.ZoomExtent( viewer );
+			// twice the extent, so that both corners lie inside the viewer's space for snaps
+			View wide = viewer.View;
+			wide.Width *= 2;
+			wide.Height *= 2;
+			viewer.SetView( wide );
 			ZoomRectangle command = new ZoomRectangle();
 			command.Viewer = viewer;
 			processor.Start( command, 100 );

@@ -56,7 +56,7 @@ namespace Dravarel.AdkImp
                 Hit hit = w.m_document.HitOf(link);
                 hits.Add(new HitWithFeedback { m_hit = hit, m_snapCode = s.vertex ? SnapResult.Vertex : SnapResult.Line, m_feedbackPoint = new Point(s.x, s.y, s.z) });
             }
-            if ((hitGeometry & HitGeometry.Free) == HitGeometry.Free && point.IsFinite)
+            if ((hitGeometry & HitGeometry.Position) == HitGeometry.Position && point.IsFinite)
             {
                 bool grid = snapCode == SnapCode.Grid && gridOn && gridSpacingX > 0 && gridSpacingY > 0;
                 Point at = grid ? new Point(Math.Round(point.X / gridSpacingX) * gridSpacingX, Math.Round(point.Y / gridSpacingY) * gridSpacingY, point.Z) : point;

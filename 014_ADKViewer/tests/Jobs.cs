@@ -154,6 +154,35 @@ namespace ADKViewer.Tests
 			Assert.True( viewer.View.ExpandView );
 		}
 
+		static void wait( int ms ) { DateTime until = DateTime.Now.AddMilliseconds( ms ); while( DateTime.Now < until ) Application.DoEvents(); }
+
+		/// <summary>The pointer moved to a model point and clicked there: the click takes the snap its hover found.</summary>
+		void pick( Dravarel.Adk.Point model )
+		{
+			Control inner = get<Control>( "viewer1" ).Controls.OfType<Dravarel.Adk.UI.Controls.Viewer>().Single();
+			Dravarel.Adk.Point d = viewer.ToDisplay( model );
+			var e = new MouseEventArgs( MouseButtons.Left, 1, (int)Math.Round( d.X ), (int)Math.Round( d.Y ), 0 );
+			Action<string> raise = m => typeof( Control ).GetMethod( m, own ).Invoke( inner, new object[] { e } );
+			raise( "OnMouseMove" );
+			wait( 200 );
+			raise( "OnMouseDown" );
+			raise( "OnMouseUp" );
+			// past the double-click wait, so the next press is a new click
+			wait( SystemInformation.DoubleClickTime + 100 );
+		}
+
+		[Fact]
+		public void ZoomRectangleTakesCornersInEmptySpace()
+		{
+			start( sample );
+			click( "Lollipop" );
+			// both corners in the left room, away from every line
+			Assert.Empty( answering( () => { pick( new Dravarel.Adk.Point( 1000, 5000, 0 ) ); pick( new Dravarel.Adk.Point( 4000, 7000, 0 ) ); } ) );
+			Assert.InRange( viewer.View.Center.X, 2450, 2550 );
+			Assert.InRange( viewer.View.Center.Y, 5950, 6050 );
+			Assert.True( viewer.View.Width < 4000 );
+		}
+
 		/// <summary>Prints the shown view onto a bitmap page through the print handler.</summary>
 		Bitmap printed( string colorMode )
 		{
