@@ -46,7 +46,7 @@ namespace Dravarel.AdkImp.Tests
             Assert.Equal(0, session.Documents.Count);
 
             Document again = Document.Open(session, path);
-            Assert.Same(again, session.Documents["plan"]);
+            Assert.Same(again, session.Documents[path]);
             Window w = again.Windows["Ground floor"];
             Assert.NotNull(w);
             Assert.Equal("Front", w.DefaultSavedView.Name);

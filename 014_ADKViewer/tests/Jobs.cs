@@ -100,11 +100,11 @@ namespace ADKViewer.Tests
 		public void OpensDrawingsFromTheCommandLineAndByDropIntoTheTree()
 		{
 			start( sample );
-			Assert.Equal( new[] { "Sample" }, names( tree.Nodes ) );
-			Assert.Equal( new[] { "Plan", "Walls only" }, names( node( "Sample" ).Nodes ) );
-			Assert.Equal( new[] { "Left room", "Whole" }, names( node( "Sample", "Plan" ).Nodes ) );
+			Assert.Equal( new[] { sample }, names( tree.Nodes ) );
+			Assert.Equal( new[] { "Plan", "Walls only" }, names( node( sample ).Nodes ) );
+			Assert.Equal( new[] { "Left room", "Whole" }, names( node( sample, "Plan" ).Nodes ) );
 			Assert.Equal( "Plan", viewer.Window.Name );
-			Assert.Equal( "MicroGDS Viewer - Sample - Plan - Whole", form.Text );
+			Assert.Equal( "MicroGDS Viewer - " + sample + " - Plan - Whole", form.Text );
 
 			var data = new DataObject();
 			data.SetData( "FileNameW", new[] { second } );
@@ -112,33 +112,42 @@ namespace ADKViewer.Tests
 			call( "docView1_DragEnter", tree, drag );
 			Assert.Equal( DragDropEffects.Copy, drag.Effect );
 			call( "docView1_DragDrop", tree, drag );
-			Assert.Equal( new[] { "Sample", "Second" }, names( tree.Nodes ) );
+			Assert.Equal( new[] { sample, second }, names( tree.Nodes ) );
 			Assert.Equal( "Site", viewer.Window.Name );
+		}
+
+		[Fact]
+		public void OpeningAnOpenDrawingAgainSelectsIt()
+		{
+			start( sample, second );
+			call( "DocOpen", new object[] { new[] { sample } } );
+			Assert.Equal( new[] { sample, second }, names( tree.Nodes ) );
+			Assert.Equal( "Plan", viewer.Window.Name );
 		}
 
 		[Fact]
 		public void SelectingASavedViewOrWindowShowsIt()
 		{
 			start( sample );
-			tree.SelectedNode = node( "Sample", "Plan", "Left room" );
+			tree.SelectedNode = node( sample, "Plan", "Left room" );
 			Application.DoEvents();
 			Assert.Equal( 2500, viewer.View.Center.X, 3 );
-			Assert.Equal( "MicroGDS Viewer - Sample - Plan - Left room", form.Text );
-			Assert.Equal( (int)Form1.TreeViewImages.Vue2DIsDrawn, node( "Sample", "Plan", "Left room" ).ImageIndex );
-			Assert.Equal( (int)Form1.TreeViewImages.VueIsNotDrawn, node( "Sample", "Plan", "Whole" ).ImageIndex );
+			Assert.Equal( "MicroGDS Viewer - " + sample + " - Plan - Left room", form.Text );
+			Assert.Equal( (int)Form1.TreeViewImages.Vue2DIsDrawn, node( sample, "Plan", "Left room" ).ImageIndex );
+			Assert.Equal( (int)Form1.TreeViewImages.VueIsNotDrawn, node( sample, "Plan", "Whole" ).ImageIndex );
 
-			tree.SelectedNode = node( "Sample", "Walls only" );
+			tree.SelectedNode = node( sample, "Walls only" );
 			Application.DoEvents();
 			Assert.Equal( "Walls only", viewer.Window.Name );
-			Assert.Equal( (int)Form1.TreeViewImages.Vue2DIsDrawn, node( "Sample", "Walls only", "All walls" ).ImageIndex );
-			Assert.Equal( (int)Form1.TreeViewImages.WndIsNotDrawn, node( "Sample", "Plan" ).ImageIndex );
+			Assert.Equal( (int)Form1.TreeViewImages.Vue2DIsDrawn, node( sample, "Walls only", "All walls" ).ImageIndex );
+			Assert.Equal( (int)Form1.TreeViewImages.WndIsNotDrawn, node( sample, "Plan" ).ImageIndex );
 		}
 
 		[Fact]
 		public void ViewMenuZoomsToTheExtentExpandsAndStepsThroughTheHistory()
 		{
 			start( sample );
-			tree.SelectedNode = node( "Sample", "Plan", "Left room" );
+			tree.SelectedNode = node( sample, "Plan", "Left room" );
 			Application.DoEvents();
 			Assert.True( get<MenuItem>( "Shreddie" ).Enabled );
 			click( "Shreddie" );
@@ -227,9 +236,9 @@ namespace ADKViewer.Tests
 			Assert.Equal( "&2 " + sample, get<MenuItem>( "menuFile2" ).Text );
 			Assert.False( get<MenuItem>( "menuFile3" ).Visible );
 			click( "FileClose" );
-			Assert.Equal( new[] { "Sample" }, names( tree.Nodes ) );
+			Assert.Equal( new[] { sample }, names( tree.Nodes ) );
 			click( "menuFile1" );
-			Assert.Equal( new[] { "Sample", "Second" }, names( tree.Nodes ) );
+			Assert.Equal( new[] { sample, second }, names( tree.Nodes ) );
 
 			start();
 			Assert.Equal( "&1 " + second, get<MenuItem>( "menuFile1" ).Text );

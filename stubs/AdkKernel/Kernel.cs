@@ -37,8 +37,13 @@ public static unsafe partial class AdkNative
 
     public static AdkDoc* CreateDocument(string name) { return Wrap(new Drawing(name)); }
 
-    /// <summary>Opens a drawing file; a file that is no drawing throws InvalidDataException.</summary>
-    public static AdkDoc* OpenDocument(string path) { return Wrap(AdkKernel.Drawing.Load(path)); }
+    /// <summary>Opens a drawing file, named by the path it is opened by; a file that is no drawing throws InvalidDataException.</summary>
+    public static AdkDoc* OpenDocument(string path)
+    {
+        Drawing d = AdkKernel.Drawing.Load(path);
+        d.Recs[0].Props["name"] = path;
+        return Wrap(d);
+    }
 
     public static AdkDoc* ReadDocument(string name, Stream stream)
     {
