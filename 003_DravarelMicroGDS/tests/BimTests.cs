@@ -114,6 +114,7 @@ namespace Dravarel.MicroGDS.Tests {
       wallClass.OnEdit(w, w);
       // Each 6000 x 2700 x 100 leaf less the door's 1000 x 2250 opening through it.
       Assert.Equal(new[] { 1.395e9, 1.395e9 }, w.GetPrimitives<ClumpPrimitive>().Select(c => System.Math.Round(c.Volume())));
+      Assert.All(w.GetPrimitives<ClumpPrimitive>(), c => Assert.True(c.IsSolid));
     }
 
     [Fact]

@@ -3,7 +3,8 @@
 // BSP-tree boolean written here from the well-known method: each solid's convex polygons build a
 // tree of splitting planes, each solid's polygons are clipped by the other's tree, and a solid is
 // turned inside out to take its complement. Faces with holes, or not convex, are first cut into
-// convex strips; corners of the result that coincide are merged into one.
+// convex strips; corners of the result that coincide are merged into one, and each face's edges are
+// split at the corners lying on them.
 using System;
 using System.Collections.Generic;
 
@@ -190,7 +191,8 @@ namespace AdkKernel
             return r;
         }
 
-        /// <summary>The tree's polygons as faces, corners that coincide made one (the same array).</summary>
+        /// <summary>The tree's polygons as faces, corners that coincide made one (the same array), each
+        /// edge split at the corners on it.</summary>
         static List<SolidFace> faces(Node a)
         {
             var points = new Dictionary<Tuple<double, double, double>, double[]>();
@@ -207,6 +209,25 @@ namespace AdkKernel
                 }
                 while (loop.Count > 1 && loop[0] == loop[loop.Count - 1]) loop.RemoveAt(loop.Count - 1);
                 if (loop.Count >= 3) faces.Add(new SolidFace { Loops = { loop }, Material = p.Mat });
+            }
+            // Each edge is split at the corners lying on it, so that it meets its neighbours' edges end to end.
+            V of(double[] q) => new V(q[0], q[1], q[2]);
+            foreach (SolidFace f in faces)
+            {
+                List<double[]> ps = f.Loops[0], loop = f.Loops[0] = new List<double[]>();
+                for (int i = 0; i < ps.Count; i++)
+                {
+                    V o = of(ps[i]), d = of(ps[(i + 1) % ps.Count]) - o;
+                    var on = new SortedList<double, double[]>();
+                    foreach (double[] q in points.Values)
+                    {
+                        V e = of(q) - o;
+                        double t = e.Dot(d) / d.Dot(d);
+                        if (t > 0 && t < 1 && q != ps[i] && q != ps[(i + 1) % ps.Count] && (e - d * t).Dot(e - d * t) < Eps * Eps) on[t] = q;
+                    }
+                    loop.Add(ps[i]);
+                    loop.AddRange(on.Values);
+                }
             }
             return faces;
         }
