@@ -10,8 +10,8 @@ namespace BimExample {
   /// Plays the CAD program: in a domain with the host session, it makes a drawing, calls the BIM
   /// classes as objects are edited and placed (a wall from a line, a door, a window and a user's
   /// opening placed in it, a slab from a closed outline, then each view kind), as linked objects
-  /// hear of a move, as a base height changes and as a viewer's selection changes, and prints
-  /// what they wrote.
+  /// hear of a move, as a base height changes, as a viewer's selection changes and as the door
+  /// moves off the wall, and prints what they wrote.
   /// </summary>
   static class Program {
     // The CAD program finds an object's intelligent class by name.
@@ -179,6 +179,13 @@ namespace BimExample {
         intelligent<IIntelligentView>("GAView").OnSelectionChanged(viewer, selection);
         Console.WriteLine("selecting the wall marks: {0}", string.Join(", ", viewer.ExtraData.GetPrimitives<Primitive>().Select(p => p.GetType().Name + " " + span(p))));
       }
+
+      // The door placed on the layer instead: the wall hears of it and, edited again, no longer cuts it.
+      Hit doorHit = objHit(door, door.Axes.Origin);
+      doorClass.OnPlaced(doorHit, onLayer);
+      wallClass.OnLinkedPlaced(wall, doorHit, onLayer);
+      wallClass.OnEdit(wall, wall);
+      report("wall after the door moved off it", wall);
     }
   }
 }

@@ -117,6 +117,33 @@ namespace Dravarel.MicroGDS.Tests {
     }
 
     [Fact]
+    public void DoorMovedOffItsWallNoLongerCutsItAndPlacedBackTwiceCutsItOnce() {
+      PlainObj w = wall(), door = PlainObj.Create(layer, null, "IfcDoor"), window = PlainObj.Create(layer, null, "IfcWindow");
+      door.Axes = new Axes(new Point(1000, 0, 0));
+      window.Axes = new Axes(new Point(4000, 0, 0));
+      store(window, AttVal.Length("IfcWindow#OverallWidth", 1200), AttVal.Length("IfcWindow#OverallHeight", 1000), AttVal.Length("IfcOpening#MGDSBaseHeight", 900));
+      var wallClass = new WallStandardCase();
+      Hit doorHit = objHit(door, door.Axes.Origin), onWall = objHit(w, door.Axes.Origin);
+      foreach ((PlainObj o, WallOpening c) in new (PlainObj, WallOpening)[] { (door, new Door()), (window, new Dravarel.MicroGDS.BIM.Window()) }) {
+        c.OnEdit(null, o);
+        c.OnPlaced(objHit(o, o.Axes.Origin), objHit(w, o.Axes.Origin));
+        wallClass.OnOtherPlaced(objHit(w, o.Axes.Origin), objHit(o, o.Axes.Origin));
+        c.OnEdit(o, o);
+      }
+      Hit onLayer = new Hit(layer.Document, HitGeometry.Layer, SnapType.Fixed, default(Point), default(Arc), layer, null, null, 0, 0, Justification.CenterCenter);
+      new Door().OnPlaced(doorHit, onLayer);
+      wallClass.OnLinkedPlaced(w, doorHit, onLayer);
+      wallClass.OnEdit(w, w);
+      Assert.Null(door.AttributeData["*IOIInsertedIn"]);
+      Assert.Single((LinkAttributeDatum)w.AttributeData["*IOICutters"]);
+      // Each 6000 x 2700 x 100 leaf less only the window's 1200 x 1000 opening.
+      Assert.Equal(new[] { 1.5e9, 1.5e9 }, w.GetPrimitives<ClumpPrimitive>().Select(c => System.Math.Round(c.Volume())));
+      wallClass.OnLinkedPlaced(w, doorHit, onWall);
+      wallClass.OnLinkedPlaced(w, doorHit, onWall);
+      Assert.Equal(2, ((LinkAttributeDatum)w.AttributeData["*IOICutters"]).Count);
+    }
+
+    [Fact]
     public void WindowGetsItsCutterAndAChangedBaseHeightConstrainsIt() {
       PlainObj before = PlainObj.Create(layer, null, "IfcWindow"), window = PlainObj.Create(layer, null, "IfcWindow");
       store(before, AttVal.Length("IfcOpening#MGDSBaseHeight", 0));

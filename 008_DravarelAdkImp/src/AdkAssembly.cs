@@ -63,6 +63,7 @@ namespace Dravarel.AdkImp
             m_document = document;
             m_parent = parent;
             this.m_rec = rec;
+            document.Keep(rec, this);
         }
 
         public override Dravarel.Adk.Layer Layer

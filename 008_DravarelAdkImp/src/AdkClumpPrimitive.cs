@@ -47,6 +47,7 @@ namespace Dravarel.AdkImp
 	        m_document = document;
 	        m_parent = parent;
 	        m_rec = rec;
+	        document.Keep(rec, this);
         }
 
 //===========================================================================

@@ -41,6 +41,23 @@ namespace Dravarel.AdkImp
 
         #region record access under the document lock
 
+        /// <summary>
+        /// One live wrapper per object, layer and primitive record, so == compares them: their
+        /// constructors enter themselves here and the readers of records look here first.
+        /// </summary>
+        [NonSerialized]
+        readonly Dictionary<ulong, WeakReference> m_live = new Dictionary<ulong, WeakReference>();
+
+        internal void Keep(ulong rec, object wrapper) { m_live[rec] = new WeakReference(wrapper); }
+
+        /// <summary>The live wrapper of the record while it still stands for that record here, else null.</summary>
+        internal T Live<T>(ulong rec) where T : class
+        {
+            WeakReference w;
+            IDocObject o = m_live.TryGetValue(rec, out w) ? w.Target as IDocObject : null;
+            return o != null && o.Rec == rec && o.AdkDocument == this ? o as T : null;
+        }
+
         internal unsafe string GetText(ulong rec, string key)
         {
             using (DocInterlock l = new DocInterlock(this, false, false))
@@ -185,7 +202,7 @@ namespace Dravarel.AdkImp
         internal AdkLayer layerOfLink(int linkNumber)
         {
             ulong rec = FindChild(0, RecKind.Layer, "link", linkNumber.ToString(System.Globalization.CultureInfo.InvariantCulture));
-            return rec == ulong.MaxValue ? null : new AdkLayer(this, this, rec);
+            return rec == ulong.MaxValue ? null : Live<AdkLayer>(rec) ?? new AdkLayer(this, this, rec);
         }
 
         #endregion

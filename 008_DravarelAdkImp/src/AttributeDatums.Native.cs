@@ -147,7 +147,7 @@ namespace Dravarel.AdkImp
 
         internal static Hit Decode(AdkDocument document, double[] v, int at)
         {
-            Layer layer = v[at + 5] < 0 ? null : new AdkLayer(document, document, (ulong)v[at + 5]);
+            Layer layer = v[at + 5] < 0 ? null : document.Live<AdkLayer>((ulong)v[at + 5]) ?? new AdkLayer(document, document, (ulong)v[at + 5]);
             Obj obj = v[at + 6] < 0 ? null : RecordWrappers.Obj(document, (ulong)v[at + 6]);
             Primitive prim = v[at + 7] < 0 ? null : RecordWrappers.Primitive(document, (ulong)v[at + 7]);
             return new Hit(document.Document, (HitGeometry)(int)v[at], (SnapType)(int)v[at + 1], new Point(v[at + 2], v[at + 3], v[at + 4]),

@@ -17,12 +17,12 @@ namespace Dravarel.AdkImp
         {
             m_document = document;
             m_recs = document.Children(0, RecKind.Layer);
-            m_layer = m_recs.Length == 0 ? null : new AdkLayer(document, document, m_recs[0]);
+            m_layer = m_recs.Length == 0 ? null : document.Live<AdkLayer>(m_recs[0]) ?? new AdkLayer(document, document, m_recs[0]);
         }
 
         public override Layer NextLayer()
         {
-            m_layer = ++m_index < m_recs.Length ? new AdkLayer(m_document, m_document, m_recs[m_index]) : null;
+            m_layer = ++m_index < m_recs.Length ? m_document.Live<AdkLayer>(m_recs[m_index]) ?? new AdkLayer(m_document, m_document, m_recs[m_index]) : null;
             return m_layer;
         }
     }

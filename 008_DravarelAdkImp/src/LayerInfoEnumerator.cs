@@ -40,7 +40,7 @@ namespace Dravarel.AdkImp
         {
             foreach (ulong rec in document.Children(0, RecKind.Layer))
             {
-                var layer = new AdkLayer(document, document, rec);
+                var layer = document.Live<AdkLayer>(rec) ?? new AdkLayer(document, document, rec);
                 if (AdkNative.WildMatch(nameSearchPattern, layer.Name))
                     m_layers.Add(new LayerDescriptorImp(document, layer));
             }

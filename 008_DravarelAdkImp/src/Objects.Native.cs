@@ -73,8 +73,10 @@ namespace Dravarel.AdkImp
 			AdkDocument target = owner.AdkDocument;
 			if (target != document)
 			{
-				ulong copy = ObjRecords.Copy(target, owner.Rec, placeBefore, RecordWrappers.Obj(document, rec));
+				Obj moved = RecordWrappers.Obj(document, rec);
+				ulong copy = ObjRecords.Copy(target, owner.Rec, placeBefore, moved);
 				document.DeleteRecord(rec);
+				target.Keep(copy, moved);
 				return copy;
 			}
 			for (ulong up = owner.Rec; up != 0; up = document.ParentOf(up))
@@ -347,7 +349,7 @@ namespace Dravarel.AdkImp
 			if (layer == null)
 				foreach (ulong rec in m_document.Children(0, RecKind.Layer))
 					if (m_document.GetText(rec, "name") == LibraryObjLayerName)
-						layer = new AdkLayer(m_document, m_document, rec);
+						layer = m_document.Live<AdkLayer>(rec) ?? new AdkLayer(m_document, m_document, rec);
 			Obj found = layer == null ? null : layer.Objs[LibraryObjLinkNumber];
 			if (found == null)
 				throw new InvalidOperationException("the library object of this instance is not found");

@@ -18,6 +18,7 @@ namespace Dravarel.AdkImp {
 			this.m_document = document;
 			this.m_parent = parent;
 			this.m_rec = rec;
+			document.Keep(rec, this);
 		}
 
 		// Rec property
@@ -150,6 +151,7 @@ namespace Dravarel.AdkImp {
 			this.m_document = document;
 			this.m_parent = parent;
 			this.m_rec = rec;
+			document.Keep(rec, this);
 		}
 
 		// Rec property
@@ -271,6 +273,7 @@ namespace Dravarel.AdkImp {
 			this.m_document = document;
 			this.m_parent = parent;
 			this.m_rec = rec;
+			document.Keep(rec, this);
 		}
 
 		// Rec property

@@ -28,6 +28,9 @@ namespace Dravarel.AdkImp
 		internal static Primitive Wrap(AdkPlainObj parent, ulong rec)
 		{
 			AdkDocument document = parent.m_document;
+			Primitive live = document.Live<Primitive>(rec);
+			if (live != null && live.Obj == parent)
+				return live;
 			switch (document.GetText(rec, "type"))
 			{
 				case "text": return new AdkTextPrimitive(document, parent, rec);
@@ -75,6 +78,7 @@ namespace Dravarel.AdkImp
 			{
 				ulong copy = ((IDocObject)Copy(from, parent, placeBefore)).Rec;
 				from.AdkDocument.DeleteRecord(from.Rec);
+				document.Keep(copy, from);
 				return copy;
 			}
 			bool moved = document.ParentOf(from.Rec) != parent.m_rec;

@@ -4,7 +4,8 @@ using Dravarel.Adk;
 namespace Dravarel.AdkImp
 {
     /// <summary>
-    /// Builds the wrapper for an object or primitive record from its place in the drawing: objects
+    /// Gives the live wrapper of an object or primitive record, else builds it from its place in the
+    /// drawing (a record moved since, as by a checkpoint's restore, gets a new one): objects
     /// sit under an object class (Ocd) of a layer or of an assembly, or directly in an assembly;
     /// primitives sit in plain objects. The "type" property tells the kinds apart.
     /// </summary>
@@ -16,8 +17,11 @@ namespace Dravarel.AdkImp
             if (document.KindOf(parent) == RecKind.Ocd)
                 parent = document.ParentOf(parent);
             ILayerLike owner = document.KindOf(parent) == RecKind.Layer
-                ? (ILayerLike)new AdkLayer(document, document, parent)
+                ? (ILayerLike)(document.Live<AdkLayer>(parent) ?? new AdkLayer(document, document, parent))
                 : (ILayerLike)Obj(document, parent);
+            Obj live = document.Live<Obj>(rec);
+            if (live != null && live.LayerLike == owner)
+                return live;
             switch (document.GetText(rec, "type"))
             {
                 case "assembly": return new AdkAssembly(document, owner, rec);
@@ -28,16 +32,7 @@ namespace Dravarel.AdkImp
 
         internal static Primitive Primitive(AdkDocument document, ulong rec)
         {
-            AdkPlainObj obj = (AdkPlainObj)Obj(document, document.ParentOf(rec));
-            switch (document.GetText(rec, "type"))
-            {
-                case "text": return new AdkTextPrimitive(document, obj, rec);
-                case "clump": return new AdkClumpPrimitive(document, obj, rec);
-                case "raster": return new AdkRasterPrimitive(document, obj, rec);
-                case "photo": return new AdkPhotoPrimitive(document, obj, rec);
-                case "ole": return new AdkOlePrimitive(document, obj, rec);
-                default: return new AdkLinePrimitive(document, obj, rec);
-            }
+            return PrimitiveRecords.Wrap((AdkPlainObj)Obj(document, document.ParentOf(rec)), rec);
         }
     }
 }

@@ -86,7 +86,7 @@ namespace Dravarel.AdkImp
 				{
 					case RecKind.Obj: m_item = RecordWrappers.Obj(m_document, rec); break;
 					case RecKind.Primitive: m_item = RecordWrappers.Primitive(m_document, rec); break;
-					case RecKind.Layer: m_item = new AdkLayer(m_document, m_document, rec); break;
+					case RecKind.Layer: m_item = m_document.Live<AdkLayer>(rec) ?? new AdkLayer(m_document, m_document, rec); break;
 				}
 			}
 			return m_item;

@@ -106,6 +106,20 @@ namespace Dravarel.AdkImp.Tests
         }
 
         [Fact]
+        public void SelectionGivesTheLayerOfConsecutiveObjectsOnce()
+        {
+            Document doc = Document.Create(session, "layers");
+            Layer a = Layer.Create(doc, "A"), b = Layer.Create(doc, "B");
+            using (var sel = new Dravarel.Adk.Selection(doc))
+            {
+                sel.Add(PlainObj.Create(a, null, "X"));
+                sel.Add(PlainObj.Create(a, null, "Y"));
+                sel.Add(PlainObj.Create(b, null, "Z"));
+                Assert.Equal(new[] { a, b }, sel.GetLayers().ToArray());
+            }
+        }
+
+        [Fact]
         public void ClassUsedOnlyInAnAssemblyIsFoundFromTheLayer()
         {
             Document doc = Document.Create(session, "asm");
