@@ -288,12 +288,12 @@ namespace Dravarel.Adk.UI
         }
 
         /// <summary>
-        /// Only point hits become wave points. A wave point gets segment guides plus one guide per
-        /// GuideAngles vector, and it becomes the new reference point.
+        /// Only hits with a position become wave points. A wave point gets segment guides plus one
+        /// guide per GuideAngles vector, and it becomes the new reference point.
         /// </summary>
         private void addWavePoint(Hit h, Guide[] guides, System.Drawing.Point screenPosition)
         {
-            if ((HitGeometry.Point & h.HitGeometry) == HitGeometry.Point)
+            if ((HitGeometry.Position & h.HitGeometry) == HitGeometry.Position)
             {
                 if (EnableGuides && currentCommand != null)
                 {
@@ -2695,7 +2695,7 @@ namespace Dravarel.Adk.UI
                             settings.HitOnlyEditable, settings.HitInclusionList, settings.AllowAxesSnap,
                             settings.AllowTangentSnap, settings.AllowNormalSnap, settings.GridOn,
                             settings.GridSpacing.X, settings.GridSpacing.Y, settings.ObserveHiddenLine,
-                            settings.ReferenceAxes, settings.ReferencePoint);
+                            settings.ReferenceAxes, settings.ReferencePoint, null);
 
                         pathStartHits = new Hit[x.Length];
                         for (int i = 0; i < x.Length; i++)

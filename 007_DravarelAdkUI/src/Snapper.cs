@@ -89,7 +89,7 @@ namespace Dravarel.Adk.UI
 			return new ASnapEventArgs( modifierKeys, mouseButtons, allowedEffect, data, tickCount, window, overlaySet, hit, null, true );
 		}
 
-		/// <summary>Snaps at once at view-plane position (x, y); the hits come best first, none when nothing is found.</summary>
+		/// <summary>Snaps at once at view-plane position (x, y), onto the drawing or the guides; the hits come best first, none when nothing is found.</summary>
 		public static HitWithFeedback[] ScreenSnapHits( double x, double y, SnapCode snapCode, Window window, OverlaySet overlaySet,
 			View view, Presentation extraDataPresentation, double radius, ISnapperSettings settings, ICollection<Guide> guides,
 			Keys modifierKeys, MouseButtons mouseButtons, DragDropEffects allowedEffect, IDataObject data, int tickCount )
@@ -99,7 +99,7 @@ namespace Dravarel.Adk.UI
 				settings.HitOnlyEditable, settings.HitInclusionList, settings.AllowAxesSnap,
 				settings.AllowTangentSnap, settings.AllowNormalSnap, settings.GridOn,
 				settings.GridSpacing.X, settings.GridSpacing.Y, settings.ObserveHiddenLine,
-				settings.ReferenceAxes, settings.ReferencePoint );
+				settings.ReferenceAxes, settings.ReferencePoint, guides );
 		}
 
 		/// <summary>As ScreenSnapHits, giving the best hit (or none) as a snap event.</summary>
@@ -144,7 +144,7 @@ namespace Dravarel.Adk.UI
 				settings.HitOnlyEditable, settings.HitInclusionList, settings.AllowAxesSnap,
 				settings.AllowTangentSnap, settings.AllowNormalSnap, settings.GridOn,
 				settings.GridSpacing.X, settings.GridSpacing.Y, settings.ObserveHiddenLine,
-				settings.ReferenceAxes, settings.ReferencePoint,
+				settings.ReferenceAxes, settings.ReferencePoint, guides,
 				delegate( HitWithFeedback[] hits, Vector feedbackPlaneNormal )
 				{
 					if( mine != queued )

@@ -22,6 +22,7 @@ namespace Dravarel.Adk.UI.Tests
 	{
 		readonly Session session = new Session();
 		readonly Window window;
+		readonly Layer layer;
 		readonly Form form = new Form();
 		readonly Viewer viewer = new Viewer();
 		static readonly Point far = new Point( 1000, 500, 0 );
@@ -30,7 +31,7 @@ namespace Dravarel.Adk.UI.Tests
 		{
 			Document doc = Document.Create( session, "viewing" );
 			window = Window.Create( doc, "Plan" );
-			Layer layer = Layer.Create( doc, "Lines" );
+			layer = Layer.Create( doc, "Lines" );
 			Phase.Create( window, null, layer.LinkNumber, PhaseStatus.Editable );
 			View view = new View();
 			view.Center = new Point( 0, 0, 0 );
@@ -60,21 +61,49 @@ namespace Dravarel.Adk.UI.Tests
 			typeof( Control ).GetMethod( method, BindingFlags.NonPublic | BindingFlags.Instance ).Invoke( c, new object[] { e } );
 		}
 
-		void click( Point model )
+		static void pump( int milliseconds )
+		{
+			DateTime until = DateTime.Now.AddMilliseconds( milliseconds );
+			while( DateTime.Now < until )
+				Application.DoEvents();
+		}
+
+		/// <summary>The pointer moves to the model point and rests there.</summary>
+		MouseEventArgs hover( Point model, int milliseconds )
 		{
 			Point d = viewer.ToDisplay( model );
 			MouseEventArgs e = new MouseEventArgs( MouseButtons.Left, 1, (int)Math.Round( d.X ), (int)Math.Round( d.Y ), 0 );
-			// the pointer moves there first: a click takes the snap its hover found
 			raise( viewer, "OnMouseMove", e );
-			DateTime hovered = DateTime.Now.AddMilliseconds( 200 );
-			while( DateTime.Now < hovered )
-				Application.DoEvents();
+			pump( milliseconds );
+			return e;
+		}
+
+		void click( Point model )
+		{
+			// the pointer moves there first: a click takes the snap its hover found
+			MouseEventArgs e = hover( model, 200 );
 			raise( viewer, "OnMouseDown", e );
 			raise( viewer, "OnMouseUp", e );
 			// past the double-click wait, so the next press is a new click
-			DateTime until = DateTime.Now.AddMilliseconds( SystemInformation.DoubleClickTime + 100 );
-			while( DateTime.Now < until )
-				Application.DoEvents();
+			pump( SystemInformation.DoubleClickTime + 100 );
+		}
+
+		/// <summary>A processor whose view shows (-700,-100)..(1700,1100) at 6 units a pixel, running a command of one step.</summary>
+		CommandStep start()
+		{
+			CommandProcessor processor = new CommandProcessor();
+			processor.SnapFailed += delegate( object s, SnapFailedEventArgs e ) { e.Handled = true; };
+			viewer.CommandProcessor = processor;
+			View v = viewer.View;
+			v.Center = new Point( 500, 500, 0 );
+			v.Width = 2400;
+			v.Height = 1200;
+			viewer.SetView( v );
+			Command command = new Command();
+			CommandStep step = new CommandStep();
+			command.CurrentStep = step;
+			processor.Start( command, 0 );
+			return step;
 		}
 
 		[Fact]
@@ -179,6 +208,74 @@ namespace Dravarel.Adk.UI.Tests
 			Assert.Equal( 500, v.Center.X, 3 );
 			Assert.Equal( 250, v.Center.Y, 3 );
 			Assert.True( v.Width >= 1000 - 1e-3 && v.Height >= 500 - 1e-3 );
+		}
+
+		[Fact]
+		public void TracingFollowsTheLineBackForwardsAndFromACorner()
+		{
+			LinePrimitive.Create( PlainObj.Create( layer, null, "L" ), null,
+				new Polyline( new double[] { 0, 0, 0, 0, 0, 0, 0, 1000, 0, 0, 0, 0, 0, 0, 1000, 1000, 0 } ), null );
+			CommandStep step = start();
+			step.HitGeometry = HitGeometry.LineSegmentPosition;
+			step.Tracing = Tracing.Continuous;
+			SnapEventArgs hovered = null;
+			step.HoverSnap += delegate( object s, SnapEventArgs e ) { hovered = e; };
+			// from, to, forwards: back along the line, forwards across the corner, from the corner
+			double[][] traces = { new double[] { 1000, 500, 500, 0, 0 }, new double[] { 800, 0, 1000, 300, 1 },
+				new double[] { 1000, 0, 500, 0, 0 } };
+			foreach( double[] t in traces )
+			{
+				step.TraceFrom = new Point( t[0], t[1], 0 );
+				hovered = null;
+				hover( new Point( t[2], t[3], 0 ), 200 );
+				Assert.NotNull( hovered );
+				Assert.Equal( new Point( t[0], t[1], 0 ), hovered.TraceHit0.Position );
+				Assert.True( ( hovered.Hit.Position - new Point( t[2], t[3], 0 ) ).Length < 6 );
+				Assert.Equal( t[4] == 1, hovered.TraceForwards );
+			}
+		}
+
+		[Fact]
+		public void GuidesFromTheLinesRestedOnFlashAndTakeTheSnap()
+		{
+			LinePrimitive.Create( PlainObj.Create( layer, null, "A" ), null,
+				new Polyline( new double[] { 100, 300, 0, 0, 0, 0, 0, 300, 300, 0 } ), null );
+			LinePrimitive.Create( PlainObj.Create( layer, null, "B" ), null,
+				new Polyline( new double[] { 450, 80, 0, 0, 0, 0, 0, 450, 250, 0 } ), null );
+			CommandStep step = start();
+			Hit hit = null, clicked = null;
+			step.HoverSnap += delegate( object s, SnapEventArgs e ) { hit = e.Hit; };
+			step.Snap += delegate( object s, SnapEventArgs e ) { clicked = e.Hit; };
+			// the guides' flash is painted while it is shown: one overlay more at full opacity
+			int shown = 0, most = 0;
+			foreach( Overlay o in viewer.Overlays )
+				shown++;
+			viewer.Paint += delegate
+			{
+				int n = 0;
+				foreach( Overlay o in viewer.Overlays )
+					if( o.Opacity == 1 )
+						n++;
+				most = Math.Max( most, n );
+			};
+			int rest = SystemInformation.DoubleClickTime * 3 / 2 + 700;
+			// resting on LINE_B's segment: its extension, and a parallel through the reference point (0,0)
+			hover( new Point( 450, 165, 0 ), rest );
+			Assert.True( most > shown );
+			// 2 px off a guide is on it
+			hover( new Point( 462, 700, 0 ), 200 );
+			Assert.Equal( 450, hit.Position.X, 6 );
+			hover( new Point( 12, 700, 0 ), 200 );
+			Assert.Equal( 0, hit.Position.X, 6 );
+			// resting on LINE_B's end waves: guides along the axes through it
+			hover( new Point( 450, 250, 0 ), rest );
+			hover( new Point( 700, 262, 0 ), 200 );
+			Assert.Equal( 250, hit.Position.Y, 6 );
+			// and on LINE_A's end: a click 2 px off the horizontal guide through it is on it
+			hover( new Point( 300, 300, 0 ), rest );
+			click( new Point( 380, 312, 0 ) );
+			Assert.Equal( 300, clicked.Position.Y, 6 );
+			Assert.True( Math.Abs( clicked.Position.X - 380 ) < 6 );
 		}
 
 		[Fact]

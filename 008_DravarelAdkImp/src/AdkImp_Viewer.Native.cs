@@ -308,6 +308,17 @@ namespace Dravarel.AdkImp
 
         public override Point ToModel(Point displayPoint) { return viewerImp.DisplayToModel(viewer.Handle, ref displayPoint); }
 
+        /// <summary>Shows the overlay at once: the viewer paints, and its drawing is flushed to the screen, before this returns.</summary>
+        public override void Render()
+        {
+            base.Render();
+            if (viewer.IsDisposed)
+                return;
+            viewer.Update();
+            using (Graphics g = viewer.CreateGraphics())
+                g.Flush(System.Drawing.Drawing2D.FlushIntention.Sync);
+        }
+
         public override void Draw(Polyline polyline, Pen pen)
         {
             var points = new System.Collections.Generic.List<PointF>();

@@ -18,7 +18,8 @@ namespace Dravarel.AdkImp
 
     /// <summary>
     /// Snaps over the kernel stand-in: vertices and edges of the window's primitives near the
-    /// point (nearest vertices first), and a free position where the hit geometry allows one. A
+    /// point (nearest vertices first), each with the segments through it as guides, then where the
+    /// hit geometry allows a free position, the points of the guides given and the free position. A
     /// queued hover is answered on the UI thread through the application's HoverSnap event.
     /// </summary>
     public partial class Snapper
@@ -33,7 +34,7 @@ namespace Dravarel.AdkImp
         internal static unsafe HitWithFeedback[] ThreeDSnap(Point point, SnapCode snapCode, Window window, ViewerPresentation presentation,
             double radius, HitGeometry hitGeometry, SnapEditable hitOnlyEditable, string hitInclusionList, bool allowAxesSnap,
             TNSnap allowTangentSnap, TNSnap allowNormalSnap, bool gridOn, double gridSpacingX, double gridSpacingY,
-            bool observeHiddenLine, Axes referenceAxes, Point referencePoint)
+            bool observeHiddenLine, Axes referenceAxes, Point referencePoint, ICollection<Guide> guides)
         {
             AdkWindow w = (AdkWindow)window;
             var hits = new List<HitWithFeedback>();
@@ -54,10 +55,27 @@ namespace Dravarel.AdkImp
                     continue;
                 double[] link = { (int)geometry, (int)SnapType.Fixed, s.x, s.y, s.z, s.layer, s.obj, s.prim, s.index, s.along, 0 };
                 Hit hit = w.m_document.HitOf(link);
-                hits.Add(new HitWithFeedback { m_hit = hit, m_snapCode = s.vertex ? SnapResult.Vertex : SnapResult.Line, m_feedbackPoint = new Point(s.x, s.y, s.z) });
+                Point at = new Point(s.x, s.y, s.z);
+                hits.Add(new HitWithFeedback { m_hit = hit, m_snapCode = s.vertex ? SnapResult.Vertex : SnapResult.Line, m_feedbackPoint = at,
+                    m_guides = s.segments.ConvertAll(g => new Guide(GuideSource.Snapper, new Polyline(new Arc(new Point(g[0], g[1], g[2]), new Point(g[3], g[4], g[5]))), at)).ToArray() });
             }
             if ((hitGeometry & HitGeometry.Position) == HitGeometry.Position && point.IsFinite)
             {
+                // the points of the guides, each with the guides it lies on
+                Guide[] given = guides == null ? new Guide[0] : new List<Guide>(guides).ToArray();
+                List<double[]> lines = new List<Guide>(given).ConvertAll(g => new[] { g.Polyline.Arcs[0].Start.X, g.Polyline.Arcs[0].Start.Y,
+                    g.Polyline.Arcs[0].Start.Z, g.Polyline.Arcs[0].End.X, g.Polyline.Arcs[0].End.Y, g.Polyline.Arcs[0].End.Z, g.HasEnds ? 1 : 0 });
+                foreach (SnapHit s in AdkNative.SnapGuides(lines, point.X, point.Y, Math.Max(radius, 1e-9)))
+                {
+                    Point on = new Point(s.x, s.y, s.z);
+                    hits.Add(new HitWithFeedback
+                    {
+                        m_hit = new Hit(w.Document, HitGeometry.Free, SnapType.Fixed, on, default(Arc), null, null, null, 0, 0, default(Justification)),
+                        m_guides = Array.ConvertAll(s.guides, i => given[i]),
+                        m_snapCode = s.guides.Length > 1 ? SnapResult.Xintersection : SnapResult.Line,
+                        m_feedbackPoint = on
+                    });
+                }
                 bool grid = snapCode == SnapCode.Grid && gridOn && gridSpacingX > 0 && gridSpacingY > 0;
                 Point at = grid ? new Point(Math.Round(point.X / gridSpacingX) * gridSpacingX, Math.Round(point.Y / gridSpacingY) * gridSpacingY, point.Z) : point;
                 hits.Add(new HitWithFeedback
@@ -78,11 +96,11 @@ namespace Dravarel.AdkImp
         internal unsafe void QueueHover(Point point, SnapCode snapCode, Window window, ViewerPresentation presentation,
             double radius, HitGeometry hitGeometry, SnapEditable hitOnlyEditable, string hitInclusionList, bool allowAxesSnap,
             TNSnap allowTangentSnap, TNSnap allowNormalSnap, bool gridOn, double gridSpacingX, double gridSpacingY,
-            bool observeHiddenLine, Axes referenceAxes, Point referencePoint, HitsHandler handler)
+            bool observeHiddenLine, Axes referenceAxes, Point referencePoint, ICollection<Guide> guides, HitsHandler handler)
         {
             HitWithFeedback[] hits = ThreeDSnap(point, snapCode, window, presentation, radius, hitGeometry, hitOnlyEditable,
                 hitInclusionList, allowAxesSnap, allowTangentSnap, allowNormalSnap, gridOn, gridSpacingX, gridSpacingY,
-                observeHiddenLine, referenceAxes, referencePoint);
+                observeHiddenLine, referenceAxes, referencePoint, guides);
             AdkDocument document = ((AdkWindow)window).m_document;
             SadkDocument session = document as SadkDocument;
             AdkApplication application = session == null ? null : session.m_application;

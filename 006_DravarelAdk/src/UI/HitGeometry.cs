@@ -83,8 +83,10 @@ namespace Dravarel.Adk.UI {
         ANY_MASK = Position,
         ALLOWED = 0,
         ALLOWED_REJECT = ~0,
-        Point = Position,
-        Edge = Primitive,
+        // Point | Curve is LineVertexNumber and Edge | Curve is LineSegmentPosition: 007 reads them
+        // as a line's vertex hit and a hit along a line's segment.
+        Point = 0x801,
+        Edge = 0x3001,
         Curve = LinePrimitive,
         Surface = PhotoPrimitive,
         RasterUnderlay = RasterPrimitive,
