@@ -149,6 +149,9 @@ namespace Dravarel.Adk.UI
 				{
 					if( mine != queued )
 						return;
+					// the answer's feedback replaces the last one on the overlay set, which is shown at once
+					overlaySet.Erase();
+					overlaySet.SetOpacity( 1.0 );
 					if( hits.Length == 0 )
 					{
 						SnapFailedEventArgs e = new SnapFailedEventArgs( snapCode, modifierKeys, mouseButtons, tickCount );
@@ -161,6 +164,7 @@ namespace Dravarel.Adk.UI
 						HoverFeedback( this, new FullHoverSnapEventArgs( modifierKeys, mouseButtons, allowedEffect, data,
 							tickCount, window, overlaySet, feedbackPlaneNormal, hits ) );
 					}
+					overlaySet.Render();
 				} );
 		}
 

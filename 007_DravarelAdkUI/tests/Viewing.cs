@@ -278,6 +278,63 @@ namespace Dravarel.Adk.UI.Tests
 			Assert.True( Math.Abs( clicked.Position.X - 380 ) < 6 );
 		}
 
+		/// <summary>The viewer as the screen shows it.</summary>
+		Bitmap screen()
+		{
+			Bitmap b = new Bitmap( viewer.Width, viewer.Height );
+			using( Graphics g = Graphics.FromImage( b ) )
+				g.CopyFromScreen( viewer.PointToScreen( System.Drawing.Point.Empty ), System.Drawing.Point.Empty, viewer.Size );
+			return b;
+		}
+
+		/// <summary>Whether the screen differs from what it was around a model point.</summary>
+		bool marked( Bitmap before, Point model )
+		{
+			using( Bitmap now = screen() )
+			{
+				Point d = viewer.ToDisplay( model );
+				for( int x = (int)d.X - 4; x <= d.X + 4; x++ )
+					for( int y = (int)d.Y - 4; y <= d.Y + 4; y++ )
+						if( now.GetPixel( x, y ) != before.GetPixel( x, y ) )
+							return true;
+				return false;
+			}
+		}
+
+		[Fact]
+		public void HoverFeedbackIsShownAtOnceAndReplacesTheLast()
+		{
+			LinePrimitive.Create( PlainObj.Create( layer, null, "A" ), null,
+				new Polyline( new double[] { 100, 300, 0, 0, 0, 0, 0, 300, 300, 0 } ), null );
+			LinePrimitive.Create( PlainObj.Create( layer, null, "B" ), null,
+				new Polyline( new double[] { 450, 80, 0, 0, 0, 0, 0, 450, 250, 0 } ), null );
+			LinePrimitive.Create( PlainObj.Create( layer, null, "L" ), null,
+				new Polyline( new double[] { 0, 0, 0, 0, 0, 0, 0, 1000, 0, 0, 0, 0, 0, 0, 1000, 1000, 0 } ), null );
+			CommandStep step = start();
+			step.HitGeometry = HitGeometry.Point | HitGeometry.Curve;
+			pump( 200 );
+			using( Bitmap before = screen() )
+			{
+				Point a = new Point( 300, 300, 0 ), b = new Point( 450, 250, 0 );
+				hover( a, 300 );
+				Assert.True( marked( before, a ) );
+				hover( b, 300 );
+				Assert.True( marked( before, b ) );
+				Assert.False( marked( before, a ) );
+				// a hover that finds nothing leaves no marker
+				step.HitGeometry = HitGeometry.Obj;
+				hover( new Point( 200, 700, 0 ), 300 );
+				Assert.False( marked( before, b ) );
+				// a trace's path follows the line through its corner, with no chord across it
+				step.HitGeometry = HitGeometry.LineSegmentPosition;
+				step.Tracing = Tracing.Continuous;
+				step.TraceFrom = far;
+				hover( new Point( 500, 0, 0 ), 300 );
+				Assert.True( marked( before, new Point( 1000, 0, 0 ) ) );
+				Assert.False( marked( before, new Point( 750, 250, 0 ) ) );
+			}
+		}
+
 		[Fact]
 		public void PlotterDrawsTheWindowOnAPage()
 		{
