@@ -235,13 +235,19 @@ namespace Dravarel.Adk.UI.Tests
 			}
 		}
 
-		[Fact]
-		public void GuidesFromTheLinesRestedOnFlashAndTakeTheSnap()
+		/// <summary>LINE_A from (100,300) to (300,300) and LINE_B from (450,80) to (450,250).</summary>
+		void linesAB()
 		{
 			LinePrimitive.Create( PlainObj.Create( layer, null, "A" ), null,
 				new Polyline( new double[] { 100, 300, 0, 0, 0, 0, 0, 300, 300, 0 } ), null );
 			LinePrimitive.Create( PlainObj.Create( layer, null, "B" ), null,
 				new Polyline( new double[] { 450, 80, 0, 0, 0, 0, 0, 450, 250, 0 } ), null );
+		}
+
+		[Fact]
+		public void GuidesFromTheLinesRestedOnFlashAndTakeTheSnap()
+		{
+			linesAB();
 			CommandStep step = start();
 			Hit hit = null, clicked = null;
 			step.HoverSnap += delegate( object s, SnapEventArgs e ) { hit = e.Hit; };
@@ -304,10 +310,7 @@ namespace Dravarel.Adk.UI.Tests
 		[Fact]
 		public void HoverFeedbackIsShownAtOnceAndReplacesTheLast()
 		{
-			LinePrimitive.Create( PlainObj.Create( layer, null, "A" ), null,
-				new Polyline( new double[] { 100, 300, 0, 0, 0, 0, 0, 300, 300, 0 } ), null );
-			LinePrimitive.Create( PlainObj.Create( layer, null, "B" ), null,
-				new Polyline( new double[] { 450, 80, 0, 0, 0, 0, 0, 450, 250, 0 } ), null );
+			linesAB();
 			LinePrimitive.Create( PlainObj.Create( layer, null, "L" ), null,
 				new Polyline( new double[] { 0, 0, 0, 0, 0, 0, 0, 1000, 0, 0, 0, 0, 0, 0, 1000, 1000, 0 } ), null );
 			CommandStep step = start();
