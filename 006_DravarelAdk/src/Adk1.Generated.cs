@@ -964,9 +964,9 @@ public class PhaseCollection : IEnumerable<Phase>
 			// triangle's area vector, and it points by the right-hand rule for the order p, q, r.
 			// Swapping any two points reverses the normal. Collinear or coincident points make the
 			// sum zero, and its Unit is then not finite, which IsFinite reports.
-			m_planeNormal = ((q-m_pointOnPlane).Cross(p-m_pointOnPlane)
-							+ (r-m_pointOnPlane).Cross(q-m_pointOnPlane)
-							+ (p-m_pointOnPlane).Cross(r-m_pointOnPlane)).Unit;
+			m_planeNormal = ((p-m_pointOnPlane).Cross(q-m_pointOnPlane)
+							+ (q-m_pointOnPlane).Cross(r-m_pointOnPlane)
+							+ (r-m_pointOnPlane).Cross(p-m_pointOnPlane)).Unit;
 		}
 		
 
