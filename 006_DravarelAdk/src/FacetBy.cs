@@ -19,8 +19,8 @@ namespace Dravarel.Adk {
 		/// </summary>
 		/// <param name="chordDev">Maximum deviation from faceted edge to true arc. You will get exponentially more facets as this number gets smaller</param>
 		public static FacetBy Deviation(double chordDev) {
-			// Zero passes this check.
-			if (chordDev<0) throw new ArgumentOutOfRangeException("chordDev", chordDev, "Chord deviation must be >0");
+			// Zero is rejected as well.
+			if (chordDev<=0) throw new ArgumentOutOfRangeException("chordDev", chordDev, "Chord deviation must be >0");
 			return new FacetBy(false, -1, chordDev);
 		}
 
