@@ -341,7 +341,7 @@ namespace Dravarel.Adk {
                     for (; offset<builder.Around; offset++) {
                         diff = false;
                         for (int i = 0; !diff && i<builder.Around; i++)
-                            if ((adjFront[i+offset].Start.Point - ps[i]).Length > SMath.TOL_Distance) diff = true;
+                            if ((adjFront[(i+offset) % builder.Around].Start.Point - ps[i]).Length > SMath.TOL_Distance) diff = true;
                         if (!diff) break;
                     }
                     if (!diff) {
