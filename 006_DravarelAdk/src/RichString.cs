@@ -182,7 +182,7 @@ namespace Dravarel.Adk
 
 				default:					// group text spans where possible...
 					this.spans = new ArrayList(spans.Length);
-					TextStyle f = spans[0].Format;
+					TextStyle f = (null != spans[0]) ? spans[0].Format : new TextStyle();
 					StringBuilder text = new StringBuilder();
 					foreach(RichSpan span in spans) {
 						if(null != span && span.Text.Length != 0) {
@@ -439,7 +439,7 @@ namespace Dravarel.Adk
 					++position;
 				} else {
 					int newPosition = position + s.Text.Length;
-					if(startIndex <= position)
+					if(startIndex <= position && startIndex < newPosition)
 						result[fill++] = s;
 					else if(startIndex < newPosition)
 						result[fill++] = new RichSpan(s.Format, s.Text.Substring(startIndex - position));
@@ -483,7 +483,7 @@ namespace Dravarel.Adk
 					
 					++position;
 				} else {
-					if(startIndex <= position && startIndex + count >= position + s.Text.Length)
+					if(startIndex <= position && startIndex + count >= position + s.Text.Length && s.Text.Length != 0)
 						result[fill++] = s;
 					else if(startIndex < position + s.Text.Length && startIndex + count > position) {
 						int n0 = Math.Max(startIndex, position);
@@ -1087,6 +1087,8 @@ namespace Dravarel.Adk
 										l_f.Formula = true;
 										spans.Add(new RichSpan(l_f, formula));		// commit applied formula text and clear formula state
 									}
+									if(reader.IsEmptyElement)						// self-closed, no end element follows
+										styleFill = paragraphIndexes[--paragraphFill];
 									break;
 								}
 								case "br":		// 		line break, append the line separator to the fill
