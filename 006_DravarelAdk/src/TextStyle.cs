@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using System.Globalization;
 using System.Text;
 
 namespace Dravarel.Adk
@@ -419,7 +420,7 @@ namespace Dravarel.Adk
 				// and overrides it where it is supported.
 				if (a != 255) {
 					sb.AppendFormat("; {0}: rgba({1},", propertyName, r);
-					sb.AppendFormat("{0},{1},{2:f3})", g, b, a / 255.0);
+					sb.AppendFormat(CultureInfo.InvariantCulture, "{0},{1},{2:f3})", g, b, a / 255.0);
 				}
 			} else if (cd.IsIndex) {
 				// Indexed colours are written as a vendor-prefixed property named after the CSS
@@ -441,7 +442,7 @@ namespace Dravarel.Adk
 				if (result.Length != 0)
 					result.Append("; ");
 				// Written in em units, so the size is relative to the surrounding text.
-				result.AppendFormat("font-size: {0:g}em", Size);
+				result.AppendFormat(CultureInfo.InvariantCulture, "font-size: {0:g}em", Size);
 			}
 			if (!background.IsUnset) {
 				if (result.Length != 0)
@@ -487,7 +488,7 @@ namespace Dravarel.Adk
 					if (underline == TextStyleSwitch.Yes)
 						result.Append(" underline");
 					if (strikeout == TextStyleSwitch.Yes)
-						result.Append(" strikeout");
+						result.Append(" line-through");
 				} else {
 					result.Append(" none");
 				}
