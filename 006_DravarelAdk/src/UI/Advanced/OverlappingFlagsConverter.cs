@@ -94,6 +94,12 @@ namespace Dravarel.Adk.UI.Advanced
 				sb.Append( num2 );
 			}
 			
+			// When nothing was appended, return the numeric value as text
+			if( sb.Length == 0 )
+			{
+				return num.ToString();
+			}
+
 			// Return the string after trimming the leading separator
 			return sb.ToString( listSeparator.Length, (sb.Length - listSeparator.Length ) );
 
@@ -186,13 +192,8 @@ namespace Dravarel.Adk.UI.Advanced
 			{
 				if( destinationType == typeof( string ) )
 				{
-					// With no culture given, the current culture's list separator is used, so the
-					// text varies by locale.
-					if( culture == null )
-					{
-						culture = CultureInfo.CurrentCulture;
-					}
-					return convertToText( eValue, culture.TextInfo.ListSeparator );
+					// The separator is always a comma, as the inherited parsing splits on commas.
+					return convertToText( eValue, ", " );
 
 				}
 
