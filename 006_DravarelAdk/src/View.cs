@@ -949,7 +949,7 @@ namespace Dravarel.Adk
 		{
 			if (extent.IsDegenerate)
 			{
-				new System.ArgumentOutOfRangeException("extent");
+				throw new System.ArgumentOutOfRangeException("extent");
 			}
 
 			// Corners are measured from the view-plane origin, then expressed along the rotated
