@@ -177,9 +177,8 @@ namespace Dravarel.Adk.UI.Advanced {
 		/// </summary>
 		/// <param name="defaults">The default settings object for the current command</param>
 		/// <returns>The property value for the current command with the current add-ins applied</returns>
-		public bool GetStandardDoubleClick(ICommandSettings defaults) {
-			// Unlike the members above, these are not virtual. Through this class they always
-			// return the command's own value.
+		public virtual bool GetStandardDoubleClick(ICommandSettings defaults) {
+			// Like the members above, these return the command's own value unless overridden.
 			return defaults.StandardDoubleClick;
 		}
 		/// <summary>
@@ -188,7 +187,7 @@ namespace Dravarel.Adk.UI.Advanced {
 		/// </summary>
 		/// <param name="defaults">The default settings object for the current command</param>
 		/// <returns>The property value for the current command with the current add-ins applied</returns>
-		public Keys GetCycleKeyData(ISnapperSettings defaults) {
+		public virtual Keys GetCycleKeyData(ISnapperSettings defaults) {
 			// Takes ISnapperSettings even though it sits with the command members, matching how
 			// MergedSnapperSettings calls it.
 			return defaults.CycleKeyData;
@@ -199,7 +198,7 @@ namespace Dravarel.Adk.UI.Advanced {
 		/// </summary>
 		/// <param name="defaults">The default settings object for the current command</param>
 		/// <returns>The property value for the current command with the current add-ins applied</returns>
-		public Point? GetTraceFrom(ICommandSettings defaults) {
+		public virtual Point? GetTraceFrom(ICommandSettings defaults) {
 			// Nullable. A null TraceFrom in the defaults is returned as null.
 			return defaults.TraceFrom;
 		}
@@ -209,7 +208,7 @@ namespace Dravarel.Adk.UI.Advanced {
 		/// </summary>
 		/// <param name="defaults">The default settings object for the current command</param>
 		/// <returns>The property value for the current command with the current add-ins applied</returns>
-		public Tracing GetTracing(ICommandSettings defaults) {
+		public virtual Tracing GetTracing(ICommandSettings defaults) {
 			return defaults.Tracing;
 		}
 		#endregion
