@@ -1209,7 +1209,7 @@ namespace Dravarel.Adk.UI
                                         buf[b + 7] = a.End.X; buf[b + 8] = a.End.Y; buf[b + 9] = a.End.Z;
                                     }
                                     a = start.arcs[end.segmentNumber];
-                                    int lst = ((end.segmentNumber - start.segmentNumber + start.arcs.Count) % start.arcs.Count)*7;
+                                    int lst = (nArcsOut - 1)*7;
                                     a.Split(end.alongSegment, out bulge, out pos, out up, out k);
                                     buf[lst + 3] = bulge;
                                     buf[lst + 4] = a.Up.X; buf[lst + 5] = a.Up.Y; buf[lst + 6] = a.Up.Z;
@@ -1516,6 +1516,8 @@ namespace Dravarel.Adk.UI
                     p.DashStyle = DashStyle.Dash;
                     ov.Draw(displayedLine, p);
                     Graphics g = ov.Graphics;
+                    if (g == null)
+                        continue;
                     p.DashStyle = DashStyle.Solid;
                     Point wavePos = ov.ToDisplay(guide.WavePosition);
                     Size dragSize = SystemInformation.DragSize;
@@ -1693,7 +1695,7 @@ namespace Dravarel.Adk.UI
                     List<PathOrJump> paths = new List<PathOrJump>();
                     getTracePathsAndJumps(paths, startHits, hits);
                     // The best-ranked trace path is used. getTracePathsAndJumps sorts them.
-                    p = paths[0];
+                    p = paths.Count > 0 ? paths[0] : new PathOrJump(null, new HitWithFeedback(), true);
                 }
                 else
                 {
