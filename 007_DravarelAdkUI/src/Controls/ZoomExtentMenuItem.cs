@@ -35,6 +35,7 @@ namespace Dravarel.Adk.UI.Controls
 				if( victim != null ) {
 					attach();
 				}
+				setEnabled();
 			}
 		}
 
