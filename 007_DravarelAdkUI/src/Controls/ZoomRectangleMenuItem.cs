@@ -80,6 +80,7 @@ namespace Dravarel.Adk.UI.Controls
 				// Starts the command at level 100; Start is called without a null check, so this
 				// relies on the item being disabled when there is no processor.
 				broker.Start(command, 100);
+				setEnabledAndChecked();
 			}
 			else if (command != null)
 			{
