@@ -96,6 +96,10 @@ namespace Dravarel.Adk.UI
 					{
 						m_cursor -= ctRemove;
 					}
+					else if( m_viewList.Count == 0 )
+					{
+						m_cursor = -1;
+					}
 					else
 					{
 						navigateTo( 0 );
