@@ -1395,7 +1395,7 @@ internal partial class Module1
 		// Adding enum values behaves like OR only because each flag is distinct and tested exactly
 		// once. Testing a bit twice would carry into another flag.
 		if ((wParam & 4) != 0) mods += (int)System.Windows.Forms.Keys.Shift;
-		if ((wParam & 32) != 0) mods += (int)System.Windows.Forms.Keys.Alt;
+		if ((System.Windows.Forms.Control.ModifierKeys & System.Windows.Forms.Keys.Alt) != 0) mods += (int)System.Windows.Forms.Keys.Alt;
 		return mods;
 	}
 
