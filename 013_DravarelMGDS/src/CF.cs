@@ -715,8 +715,9 @@ namespace Dravarel.MGDS
 		/// <returns>false if no more found</returns>
 		public static bool GetWndPhaseNext(int fileID, out int llink, out string phaseLabel)
 		{
-			// Same doubling scheme as GetWndPhaseFirst.
-			StringBuilder phaseLabel2 = new StringBuilder(MAX_LABEL_LENGTH);
+			// Same doubling scheme as GetWndPhaseFirst, but sized at twice the label limit so a
+			// label of maximum length never reaches the retry.
+			StringBuilder phaseLabel2 = new StringBuilder(MAX_LABEL_LENGTH*2);
 			int ret;
 			bool loopflag = false;
 			do
