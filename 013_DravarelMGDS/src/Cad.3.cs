@@ -1208,9 +1208,9 @@ namespace Dravarel.MGDS
 		{
 			MCad.CadClearErrors();
 			int freeEvent = MCad.CadGetFreeToolbarEvent(nEvent);
-			// A zero result throws here, so the "nothing chosen" value described above never
-			// reaches the caller, and -1 is returned rather than raised.
-			if (freeEvent == 0) { ApiErrorException("Cad.GetFreeToolbarEvent"); }
+			// Zero means that nothing was chosen and is returned as a normal result, while only
+			// -1 throws.
+			if (freeEvent == -1) { ApiErrorException("Cad.GetFreeToolbarEvent"); }
 			return freeEvent;
 		}
 
@@ -1260,9 +1260,9 @@ namespace Dravarel.MGDS
 		{
 			MCad.CadClearErrors();
 			int layer = MCad.CadGetLayerOfChild(llink, olink);
-			// Only -1 throws, so -1 never reaches the caller, while -2 is returned without an
-			// exception.
-			if (layer == -1) { ApiErrorException("Cad.GetLayerOfChild"); }
+			// Only -2 throws, so -2 never reaches the caller, while -1 (none found) is returned
+			// without an exception.
+			if (layer == -2) { ApiErrorException("Cad.GetLayerOfChild"); }
 			return layer;
 		}
 
@@ -1280,9 +1280,9 @@ namespace Dravarel.MGDS
 		{
 			MCad.CadClearErrors();
 			int layer = MCad.CadGetLayerOfParent(llink, out olink);
-			// Only -1 throws, so -1 never reaches the caller, while -2 is returned without an
-			// exception. olink is still assigned by the native call when this throws.
-			if (layer == -1) { ApiErrorException("Cad.GetLayerOfParent"); }
+			// Only -2 throws, so -2 never reaches the caller, while -1 (no parent) is returned
+			// without an exception. olink is still assigned by the native call when this throws.
+			if (layer == -2) { ApiErrorException("Cad.GetLayerOfParent"); }
 			return layer;
 		}
 
