@@ -1574,7 +1574,7 @@ namespace Dravarel.MGDS
             int iColour = MCad.CadGetSetColour();
             if (iColour == -1)
             {
-                ApiErrorException("Cad.GetSetColour");
+                ApiErrorExceptionIfAny("Cad.GetSetColour");
             }
             return iColour;
         }
