@@ -1044,6 +1044,7 @@ public class Form1 : System.Windows.Forms.Form {
         foreach( PaperSize ps in printDocument1.PrinterSettings.PaperSizes ) {
           PaperFit f = FitPrinterPaper( ps, height_100ths, width_in_100ths, PrintPaperTol );
           if( ( f & PaperFit.ExactFit ) == PaperFit.ExactFit ) {
+            fit = f;
             defaultPaperSize = ps;
             break;
           }
