@@ -32,6 +32,14 @@ namespace Dravarel.Adk.Tests
 		}
 
 		[Fact]
+		public void PlaneThroughThreePointsFollowsTheRightHandRule()
+		{
+			Plane p = new Plane(new Point(0, 0, 0), new Point(1, 0, 0), new Point(0, 1, 0));
+			Near(new Vector(0, 0, 1), p.Normal);
+			Assert.Equal(2.0, p.DistanceTo(new Point(5, 5, 2)), 12);
+		}
+
+		[Fact]
 		public void MirroringFlipsArcs()
 		{
 			Transformation m = new Transformation(new Axes(new Point(), 1, new Vector(1, 0, 0), AxesHandedness.LeftHanded), new Axes());

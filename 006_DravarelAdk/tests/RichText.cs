@@ -30,5 +30,18 @@ namespace Dravarel.Adk.Tests
 			Assert.Equal("Date", formula.Text);
 			Assert.Contains("&amp;", rs.Xhtml());
 		}
+
+		[Fact]
+		public void EmptyResultsAndSelfClosedElements()
+		{
+			RichString rs = RichString.FromXhtml("<span style=\"text-decoration: line-through\"/>ab <span style=\"text-decoration: line-through\">cd</span>");
+			Assert.NotEqual(TextStyleSwitch.Yes, rs.Spans[0].Format.Strikeout);
+			Assert.Equal("ab ", rs.Spans[0].Text);
+			Assert.Contains("text-decoration: line-through", rs.Xhtml());
+			Assert.Equal("", rs.Remove(0, rs.Length).Text);
+			RichString empty = new RichString(new RichSpan[0]);
+			Assert.Equal("", empty.Substring(0).Text);
+			Assert.Equal("", empty.Substring(0, 0).Text);
+		}
 	}
 }
