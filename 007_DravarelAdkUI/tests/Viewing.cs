@@ -146,6 +146,28 @@ namespace Dravarel.Adk.UI.Tests
 			Assert.True( history.NextExists );
 			history.Next();
 			Assert.Equal( 300, viewer.View.Center.X, 6 );
+			// a history cut to nothing keeps no view
+			history.Capacity = 0;
+			Assert.False( history.PreviousExists || history.NextExists );
+		}
+
+		[Fact]
+		public void MenuItemsFollowTheViewerAndTheirCommand()
+		{
+			ZoomExtentMenuItem extent = new ZoomExtentMenuItem();
+			extent.Viewer = viewer;
+			Assert.True( extent.Enabled );
+			extent.Viewer = null;
+			Assert.False( extent.Enabled );
+			viewer.CommandProcessor = new CommandProcessor();
+			ZoomRectangleMenuItem zoom = new ZoomRectangleMenuItem();
+			zoom.CommandProcessor = viewer.CommandProcessor;
+			zoom.Viewer = viewer;
+			// the first click starts the command, the second finishes it
+			zoom.PerformClick();
+			Assert.True( zoom.Checked );
+			zoom.PerformClick();
+			Assert.False( zoom.Checked );
 		}
 
 		[Fact]
@@ -233,6 +255,13 @@ namespace Dravarel.Adk.UI.Tests
 				Assert.True( ( hovered.Hit.Position - new Point( t[2], t[3], 0 ) ).Length < 6 );
 				Assert.Equal( t[4] == 1, hovered.TraceForwards );
 			}
+			// a click on another line, which no path joins to the trace's start, finds nothing
+			linesAB();
+			Hit clicked = null;
+			step.Snap += delegate( object s, SnapEventArgs e ) { clicked = e.Hit; };
+			step.TraceFrom = new Point( 500, 250, 0 );
+			click( new Point( 200, 300, 0 ) );
+			Assert.Null( clicked );
 		}
 
 		/// <summary>LINE_A from (100,300) to (300,300) and LINE_B from (450,80) to (450,250).</summary>
