@@ -349,7 +349,7 @@ namespace Dravarel.MicroGDS.Ifc
                 // Only hits whose geometry flags contain every bit of this mask are treated as
                 // inserted in a wall. Any other hit keeps the 50/50 default offsets and the
                 // object's own axes.
-                if (((int)h.HitGeometry & 0x4000303D) == 0x4000303D)
+                if ((h.HitGeometry & Dravarel.Adk.UI.HitGeometry.LineSegmentPosition) == Dravarel.Adk.UI.HitGeometry.LineSegmentPosition)
                 {
                     m_inWall = true;
                     LengthAttributeDatum lad = h.Primitive.AttributeData["*IOILeftOffset"] as LengthAttributeDatum;
