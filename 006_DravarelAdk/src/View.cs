@@ -229,8 +229,7 @@ namespace Dravarel.Adk
 				// Rotation2D is added to Round here, and SetEye subtracts it again, so the two
 				// must stay in step.
 				Vector v1 = new Vector(-hypWheelDistance * Math.Sin(this.m_round + this.m_rotation2d), hypWheelDistance * Math.Cos(this.m_round + this.m_rotation2d), Math.Sin(this.m_wheel) * Distance);
-				Point returnPoint = m_look + v1;
-				return returnPoint;
+				return m_look + v1;
 			}
 		}
 
