@@ -1083,9 +1083,9 @@ namespace Dravarel.Adk
 										styleStack[styleFill++] = next;
 									}
 									if(formula != null) {							// if span is a formula...
-										TextStyle l_f = styleStack[styleFill - 1];
-										l_f.Formula = true;
-										spans.Add(new RichSpan(l_f, formula));		// commit applied formula text and clear formula state
+										TextStyle formulaStyle = styleStack[styleFill - 1];
+										formulaStyle.Formula = true;
+										spans.Add(new RichSpan(formulaStyle, formula));		// commit applied formula text and clear formula state
 									}
 									if(reader.IsEmptyElement)						// self-closed, no end element follows
 										styleFill = paragraphIndexes[--paragraphFill];
