@@ -26,14 +26,14 @@ namespace Dravarel.Adk
         {
             // The native enumerator starts on its first item. A null there means the collection is
             // empty.
-            CharstyleEnumerator mnemEnum = m_document.Helper.CharstyleEnumerator();
-            Charstyle mnem = mnemEnum.Charstyle;
-            while (mnem != null)
+            CharstyleEnumerator charstyleEnum = m_document.Helper.CharstyleEnumerator();
+            Charstyle charstyle = charstyleEnum.Charstyle;
+            while (charstyle != null)
             {
-                Charstyle p = mnem;
+                Charstyle p = charstyle;
                 // The enumerator is advanced before yielding, so the caller's work on the current
                 // item cannot disturb the next one.
-                mnem = mnemEnum.Next();
+                charstyle = charstyleEnum.Next();
                 yield return p;
             }
         }

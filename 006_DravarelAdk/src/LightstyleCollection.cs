@@ -20,13 +20,13 @@ namespace Dravarel.Adk
 
 		public IEnumerator<Lightstyle> GetEnumerator()
 		{
-			LightstyleEnumerator mnemEnum = m_document.Helper.LightstyleEnumerator();
-			for (Lightstyle mnem = mnemEnum.Lightstyle; mnem != null; )
+			LightstyleEnumerator lightstyleEnum = m_document.Helper.LightstyleEnumerator();
+			for (Lightstyle lightstyle = lightstyleEnum.Lightstyle; lightstyle != null; )
 			{
-				Lightstyle m = mnem;
+				Lightstyle m = lightstyle;
 				// The next lightstyle is fetched before yielding, so the walk is not tied to what
 				// the caller does with the current one.
-				mnem = mnemEnum.Next();
+				lightstyle = lightstyleEnum.Next();
 				yield return m;
 			}
 		}

@@ -20,13 +20,13 @@ namespace Dravarel.Adk
 
 		public IEnumerator<Linestyle> GetEnumerator()
 		{
-			LinestyleEnumerator mnemEnum = m_document.Helper.LinestyleEnumerator();
-			for (Linestyle mnem = mnemEnum.Linestyle; mnem != null; )
+			LinestyleEnumerator linestyleEnum = m_document.Helper.LinestyleEnumerator();
+			for (Linestyle linestyle = linestyleEnum.Linestyle; linestyle != null; )
 			{
-				Linestyle m = mnem;
+				Linestyle m = linestyle;
 				// Advances before yielding so the current linestyle is handed out only after the
 				// next one is known.
-				mnem = mnemEnum.Next();
+				linestyle = linestyleEnum.Next();
 				yield return m;
 			}
 		}

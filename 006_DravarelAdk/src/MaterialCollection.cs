@@ -20,12 +20,12 @@ namespace Dravarel.Adk
 
 		public IEnumerator<Material> GetEnumerator()
 		{
-			MaterialEnumerator mnemEnum = m_document.Helper.MaterialEnumerator();
-			for (Material mnem = mnemEnum.Material; mnem != null; )
+			MaterialEnumerator materialEnum = m_document.Helper.MaterialEnumerator();
+			for (Material material = materialEnum.Material; material != null; )
 			{
-				Material m = mnem;
+				Material m = material;
 				// The next material is fetched before the current one is yielded.
-				mnem = mnemEnum.Next();
+				material = materialEnum.Next();
 				yield return m;
 			}
 		}

@@ -34,9 +34,9 @@ namespace Dravarel.Adk {
          get {
             // This is a linear scan with case-sensitive ordinal comparison. The first match wins,
             // so duplicate names shadow later views, and no match returns null.
-            foreach (SavedView mnem in this) {
-               if (mnem.Name == name)
-                  return mnem;
+            foreach (SavedView view in this) {
+               if (view.Name == name)
+                  return view;
             }
             return null;
          }

@@ -36,13 +36,13 @@ namespace Dravarel.Adk {
       }
 
       public IEnumerator<Schema> GetEnumerator() {
-         SchemaEnumerator mnemEnum = m_document.Helper.SchemaEnumerator();
-         Schema mnem = mnemEnum.Schema;
+         SchemaEnumerator schemaEnum = m_document.Helper.SchemaEnumerator();
+         Schema schema = schemaEnum.Schema;
          // As with saved views, the next schema is read before the current one is yielded. The
          // sequence stops at the first null.
-         while (mnem != null) {
-            Schema returned = mnem;
-            mnem = mnemEnum.Next();
+         while (schema != null) {
+            Schema returned = schema;
+            schema = schemaEnum.Next();
             yield return returned;
          }
       }
