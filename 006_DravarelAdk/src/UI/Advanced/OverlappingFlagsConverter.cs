@@ -27,12 +27,12 @@ namespace Dravarel.Adk.UI.Advanced
 		private static string convertToText( Enum e, string listSeparator )
 		{
 			// Get the Uint64 value of e
-			UInt64 num = Convert.ToUInt64( e );
+			UInt64 bits = Convert.ToUInt64( e );
 			FieldInfo[] fields = e.GetType().GetFields(BindingFlags.Public | BindingFlags.Static );
 
 			// Build a string for the value
 			int  i   = 0;
-			UInt64 num2 = num;
+			UInt64 unnamedBits = bits;
 
 			// Store the values as you go.
 			UInt64[] values = new UInt64[ fields.Length ];
@@ -47,9 +47,9 @@ namespace Dravarel.Adk.UI.Advanced
 
 				// A field matches only when all of its bits are set in the value. A zero-valued
 				// field matches every value.
-				if( ( val & num ) == val )
+				if( ( val & bits ) == val )
 				{
-					num2 &= ~val;
+					unnamedBits &= ~val;
 					values[ i ] = val;
 					names[ i ] = name;
 					i++;
@@ -88,16 +88,16 @@ namespace Dravarel.Adk.UI.Advanced
 
 			// Any bits that no named field covers are appended as a number, so the text still
 			// carries the whole value.
-			if( num2 != 0 )
+			if( unnamedBits != 0 )
 			{
 				sb.Append( listSeparator );
-				sb.Append( num2 );
+				sb.Append( unnamedBits );
 			}
 			
 			// When nothing was appended, return the numeric value as text
 			if( sb.Length == 0 )
 			{
-				return num.ToString();
+				return bits.ToString();
 			}
 
 			// Return the string after trimming the leading separator
@@ -114,11 +114,11 @@ namespace Dravarel.Adk.UI.Advanced
 		/// </summary>
 		private static Enum[] convertToEnumArray( Enum e )
 		{
-		  UInt64 num = Convert.ToUInt64( e );
+		  UInt64 bits = Convert.ToUInt64( e );
 			FieldInfo[] fields = e.GetType().GetFields(BindingFlags.Public | BindingFlags.Static );
 
 			int  i   = 0;
-			UInt64 num2 = num;
+			UInt64 unnamedBits = bits;
 
 			// Store the values as you go.
 			UInt64[] values = new UInt64[ fields.Length ];
@@ -128,9 +128,9 @@ namespace Dravarel.Adk.UI.Advanced
 				string name = fi.Name;
 				UInt64 val = (UInt64)(int)(fi.GetValue(null));
 
-				if( ( val & num ) == val )
+				if( ( val & bits ) == val )
 				{
-					num2 &= ~val;
+					unnamedBits &= ~val;
 					values[ i ] = val;
 					enums[ i ] = (Enum)fi.GetValue(null);
 					i++;
@@ -139,7 +139,7 @@ namespace Dravarel.Adk.UI.Advanced
 			}
 
 			// handle the case where there is an un-named bit...
-			if( num2 != 0 )
+			if( unnamedBits != 0 )
 			{
 				// A user needs to create an enumeration for e
 				throw new NotSupportedException( "Un-named bits in " + e.GetType().FullName );
