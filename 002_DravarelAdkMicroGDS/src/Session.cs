@@ -1,8 +1,8 @@
 using System;
 using System.ComponentModel;
 
-using RendererFolderBrowser = System.Windows.Forms.Design.FolderNameEditor;
-using RendererFolderEditor = System.Drawing.Design.UITypeEditor;
+using System.Drawing.Design;
+using System.Windows.Forms.Design;
 
 namespace Dravarel.Adk.MicroGDS {
     /// <summary>
@@ -36,7 +36,7 @@ namespace Dravarel.Adk.MicroGDS {
         [
         DescriptionAttribute ("The vector-font directory."),
         CategoryAttribute ("Behavior"),
-        EditorAttribute (typeof (RendererFolderBrowser), typeof (RendererFolderEditor))
+        EditorAttribute (typeof (FolderNameEditor), typeof (UITypeEditor))
         ]
         public abstract string FontFolder {
             // Implementations decide how the value is persisted and validated; the attributes
@@ -59,7 +59,7 @@ namespace Dravarel.Adk.MicroGDS {
         [
         DescriptionAttribute ("The renderer file directory."),
         CategoryAttribute ("Behavior"),
-        EditorAttribute (typeof (RendererFolderBrowser), typeof (RendererFolderEditor))
+        EditorAttribute (typeof (FolderNameEditor), typeof (UITypeEditor))
         ]
         public abstract string RendererFileFolder {
             get;
