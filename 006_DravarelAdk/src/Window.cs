@@ -115,11 +115,11 @@ namespace Dravarel.Adk
 								// Moves to the next primitive before yielding, so the enumerator
 								// has already advanced past the item the caller is holding when
 								// the caller resumes.
-								Primitive prim1 = prim;
+								Primitive current = prim;
 								prim = primEnum.NextPrimitive();
-								if (prim1 is P)
+								if (current is P)
 								{
-									yield return (P)prim1;
+									yield return (P)current;
 								}
 							}
 						}
@@ -162,11 +162,11 @@ namespace Dravarel.Adk
 							while (obj != null)
 							{
 								// Advances before yielding, in the same way as GetPrimitives.
-								Obj obj1 = obj;
+								Obj current = obj;
 								obj = objEnum.NextObj();
-								if (obj1 is O)
+								if (current is O)
 								{
-									yield return (O)obj1;
+									yield return (O)current;
 								}
 							}
 						}
