@@ -44,7 +44,7 @@ Module mGetCameraLayer
             haveCamDoc = True
         Catch mgdsAPIex As ApiException
             ' Error 205 ends silently; other API errors are shown.
-            If mgdsAPIex.ErrorOccurred(CType(0, AppErrorType), 205) Then
+            If mgdsAPIex.ErrorOccurred(AppErrorType.MGDS, AppError.RequiresDocument) Then
             Else
                 rv = MsgBox(mgdsAPIex.Message, MsgBoxStyle.OkOnly, "Camera")
             End If
