@@ -1032,17 +1032,17 @@ public class Form1 : System.Windows.Forms.Form {
         return PaperFit.No;
       }
       Dravarel.Adk.Paper paper = this.viewer1.Window.Paper;
-      double width_in_100ths = ToPaper100ths( paper.Height );
-      double height_100ths = ToPaper100ths( paper.Width );
+      double height_in_100ths = ToPaper100ths( paper.Height );
+      double width_in_100ths = ToPaper100ths( paper.Width );
       PaperSize defaultPaperSize = printDocument1.DefaultPageSettings.PaperSize;
-      PaperFit fit = FitPrinterPaper( defaultPaperSize, height_100ths, width_in_100ths, PrintPaperTol );
+      PaperFit fit = FitPrinterPaper( defaultPaperSize, width_in_100ths, height_in_100ths, PrintPaperTol );
       if( ( fit & PaperFit.ExactFit ) != PaperFit.ExactFit ) {
         fit = PaperFit.No;
         double minSize = 0;
         // An exact match ends the search. Among sizes that only fit, the smallest area (Width *
         // Height) is kept.
         foreach( PaperSize ps in printDocument1.PrinterSettings.PaperSizes ) {
-          PaperFit f = FitPrinterPaper( ps, height_100ths, width_in_100ths, PrintPaperTol );
+          PaperFit f = FitPrinterPaper( ps, width_in_100ths, height_in_100ths, PrintPaperTol );
           if( ( f & PaperFit.ExactFit ) == PaperFit.ExactFit ) {
             fit = f;
             defaultPaperSize = ps;
@@ -1115,11 +1115,11 @@ public class Form1 : System.Windows.Forms.Form {
       bool printokay = true;
       if( this.viewer1.View.ViewType == Dravarel.Adk.View.ProjectionType.LayoutZoomIn ) {
         PaperSize paper = this.printDocument1.DefaultPageSettings.PaperSize;
-        bool landscape = !this.printDocument1.DefaultPageSettings.Landscape;
+        bool portrait = !this.printDocument1.DefaultPageSettings.Landscape;
         Dravarel.Adk.Paper drawingPaper = curVue.vue.Window.Paper;
         PaperFit fit = FitPrinterPaper( paper, drawingPaper.Width, drawingPaper.Height, PrintPaperTol );
-        double paperWidth = landscape ? paper.Width : paper.Height;
-        double paperHeight = landscape ? paper.Height : paper.Width;
+        double paperWidth = portrait ? paper.Width : paper.Height;
+        double paperHeight = portrait ? paper.Height : paper.Width;
         double drawingWidth = ToPaper100ths( drawingPaper.Width );
         double drawingHeight = ToPaper100ths( drawingPaper.Height );
         if( ( ( drawingWidth > paperWidth + PrintPaperTol ) || 
