@@ -48,7 +48,7 @@ namespace Dravarel.Adk.UI.Controls {
 		/// Toggles ExpandView before base.OnClick, so Click handlers already see the new view.
 		/// </summary>
 		protected override void OnClick(EventArgs e) {
-			View	v = ((IDisplayer)victim).View;
+			View	v = victim.View;
 			v.ExpandView = !v.ExpandView;
 			victim.SetView(v);
 			base.OnClick (e);
@@ -60,9 +60,9 @@ namespace Dravarel.Adk.UI.Controls {
 			base.Dispose (disposing);
 		}
 		private void setEnabledAndChecked() {
-			if (victim != null && ((IDisplayer)victim).Window != null) {
-				View	v = ((IDisplayer)victim).View;
-				bool	isCutAway = ((IDisplayer)victim).View.ViewType == View.ProjectionType.CutAway;
+			if (victim != null && victim.Window != null) {
+				View	v = victim.View;
+				bool	isCutAway = victim.View.ViewType == View.ProjectionType.CutAway;
 				Enabled = !isCutAway;
 				// A CutAway view is shown checked but disabled, matching the toolbar button.
 				Checked = v.ExpandView | isCutAway;

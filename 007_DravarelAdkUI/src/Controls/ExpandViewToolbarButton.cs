@@ -79,10 +79,10 @@ namespace Dravarel.Adk.UI.Controls
 			}
 		}
 		private void setEnabledAndPushed() {
-			if (victim != null && ((IDisplayer)victim).Window != null) {
-				View	v = ((IDisplayer)victim).View;
+			if (victim != null && victim.Window != null) {
+				View	v = victim.View;
 				// A CutAway view is shown as pushed but disabled, so the user cannot toggle it.
-				bool	isCutAway = ((IDisplayer)victim).View.ViewType == View.ProjectionType.CutAway;
+				bool	isCutAway = victim.View.ViewType == View.ProjectionType.CutAway;
 				Enabled = !isCutAway;
 				Pushed = v.ExpandView | isCutAway;
 			} else {
@@ -95,7 +95,7 @@ namespace Dravarel.Adk.UI.Controls
 			// acted on.
 			if (e.Button == this) {
 				if (victim != null) {
-					View	v = ((IDisplayer)victim).View;
+					View	v = victim.View;
 					// The View is read, changed and handed back through SetView; the change only
 					// reaches the viewer through SetView.
 					v.ExpandView = !v.ExpandView;

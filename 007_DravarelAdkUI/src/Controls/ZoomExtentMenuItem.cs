@@ -66,7 +66,7 @@ namespace Dravarel.Adk.UI.Controls
 		private void setEnabled()
 		{
 			// Enabled only while a viewer is set and it has a window to zoom to.
-			Enabled = victim != null && ((IDisplayer)victim).Window != null;
+			Enabled = victim != null && victim.Window != null;
 		}
 
 		private void attach()

@@ -47,13 +47,12 @@ namespace Dravarel.Adk.UI.Controls
 		/// <param name="vwr">The viewer to zoom.</param>
 		public static void ZoomExtent(IViewer vwr)
 		{
-			// Nothing happens when the viewer has no window; the call also assumes the viewer
-			// implements IDisplayer.
-			Window window = ((IDisplayer)vwr).Window;
+			// Nothing happens when the viewer has no window.
+			Window window = vwr.Window;
 			if( window == null ) {
 				return;
 			}
-			View view = ((IDisplayer)vwr).View;
+			View view = vwr.View;
 			Extent extent = window.Extent;
 			// A degenerate extent is skipped, leaving the view unchanged.
 			if( !extent.IsDegenerate ) {
@@ -107,7 +106,7 @@ namespace Dravarel.Adk.UI.Controls
 
 		private void setEnabled()
 		{
-			Enabled = victim != null && ((IDisplayer)victim).Window != null;
+			Enabled = victim != null && victim.Window != null;
 		}
 
 		private void buttonClick(object sender, ToolBarButtonClickEventArgs e)
