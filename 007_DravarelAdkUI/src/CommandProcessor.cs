@@ -765,20 +765,20 @@ namespace Dravarel.Adk.UI
             int index = 0;
             OverlaySet sharedOverlaySet = null;
             // find the first entry at or above the level
-            int g = commandsByLevel.Count;
-            while (index < g)
+            int upper = commandsByLevel.Count;
+            while (index < upper)
             {
-                int i = (index + g) / 2;
-                int adjust = commandsByLevel.Keys[i];
-                if (adjust == level)
+                int i = (index + upper) / 2;
+                int midLevel = commandsByLevel.Keys[i];
+                if (midLevel == level)
                 {
                     index = i;
                     break;
                 }
-                else if (adjust < level)
+                else if (midLevel < level)
                     index = i + 1;
-                else if (adjust > level)
-                    g = i;
+                else if (midLevel > level)
+                    upper = i;
             }
             // handler to look for finished commands
             EventHandler anyCommand_Finished = new System.EventHandler(this.anyCommand_Finished);
@@ -1919,13 +1919,13 @@ namespace Dravarel.Adk.UI
                 double hr = view.Width / hoverViewer.InnerRectangle.Width * settings.SnapRadius;
                 Dravarel.Adk.Point q = hoverViewer.AdjustToDrawing(p.X, p.Y);
                 Dravarel.Adk.Point qq = view.ToViewPlane(q);
-                HitWithFeedback[] hr2 = Dravarel.Adk.UI.Snapper.ScreenSnapHits(qq.X, qq.Y, snapCode, hoverViewer.Window, null,
+                HitWithFeedback[] hits = Dravarel.Adk.UI.Snapper.ScreenSnapHits(qq.X, qq.Y, snapCode, hoverViewer.Window, null,
                   view, hoverViewer.ExtraDataPresentation, hr,
                   settings, null,
                   Control.ModifierKeys, Control.MouseButtons, DragDropEffects.None, null, startTick);
-                pathStartHits = new Hit[hr2.Length];
-                for (int i = 0; i < hr2.Length; i++)
-                    pathStartHits[i] = hr2[i].m_hit;
+                pathStartHits = new Hit[hits.Length];
+                for (int i = 0; i < hits.Length; i++)
+                    pathStartHits[i] = hits[i].m_hit;
             }
             // Cleared so PathStartHits does not replace these hits with ones from the command's
             // TraceFrom until that value changes.
@@ -2692,16 +2692,16 @@ namespace Dravarel.Adk.UI
                     if (tracePoint != null)
                     {
                         ISnapperSettings settings = SnapperSettings;
-                        Dravarel.AdkImp.HitWithFeedback[] x = Dravarel.AdkImp.Snapper.ThreeDSnap(tracePoint.Value, 0, hoverViewer.Window,
+                        Dravarel.AdkImp.HitWithFeedback[] hits = Dravarel.AdkImp.Snapper.ThreeDSnap(tracePoint.Value, 0, hoverViewer.Window,
                             (Dravarel.AdkImp.ViewerPresentation)hoverViewer.ExtraDataPresentation, 0, settings.HitGeometry,
                             settings.HitOnlyEditable, settings.HitInclusionList, settings.AllowAxesSnap,
                             settings.AllowTangentSnap, settings.AllowNormalSnap, settings.GridOn,
                             settings.GridSpacing.X, settings.GridSpacing.Y, settings.ObserveHiddenLine,
                             settings.ReferenceAxes, settings.ReferencePoint, null);
 
-                        pathStartHits = new Hit[x.Length];
-                        for (int i = 0; i < x.Length; i++)
-                            pathStartHits[i] = x[i].m_hit;
+                        pathStartHits = new Hit[hits.Length];
+                        for (int i = 0; i < hits.Length; i++)
+                            pathStartHits[i] = hits[i].m_hit;
                     }
                     else
                     {
