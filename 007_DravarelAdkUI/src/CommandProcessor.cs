@@ -2692,7 +2692,7 @@ namespace Dravarel.Adk.UI
                     if (tracePoint != null)
                     {
                         ISnapperSettings settings = SnapperSettings;
-                        Dravarel.AdkImp.HitWithFeedback[] hits = Dravarel.AdkImp.Snapper.ThreeDSnap(tracePoint.Value, 0, hoverViewer.Window,
+                        Dravarel.AdkImp.HitWithFeedback[] hits = Dravarel.AdkImp.Snapper.ThreeDSnap(tracePoint.Value, SnapCode.Neutral, hoverViewer.Window,
                             (Dravarel.AdkImp.ViewerPresentation)hoverViewer.ExtraDataPresentation, 0, settings.HitGeometry,
                             settings.HitOnlyEditable, settings.HitInclusionList, settings.AllowAxesSnap,
                             settings.AllowTangentSnap, settings.AllowNormalSnap, settings.GridOn,
