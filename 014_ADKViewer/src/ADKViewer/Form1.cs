@@ -1233,10 +1233,10 @@ public class Form1 : System.Windows.Forms.Form {
       CultureInfo curCulture = System.Globalization.CultureInfo.CurrentCulture;
       string curName = curCulture.Name;
       string curTwoLetterName = curCulture.TwoLetterISOLanguageName;
-      string[] toryTry = new string[] { 
+      string[] pathsToTry = new string[] { 
           Path.Combine( Path.Combine( basePath, curName ), "MGDSViewer.chm" ),
           Path.Combine( Path.Combine( basePath, curTwoLetterName ), "MGDSViewer.chm" ) };
-      foreach( string basetry in toryTry ) {
+      foreach( string basetry in pathsToTry ) {
         try {
           if( System.IO.File.Exists( basetry ) ) {
             showHelpPath( basetry, keyword );
