@@ -19,8 +19,7 @@ namespace Dravarel.AdkImp
         public override String ToString()
         {
             string docstr = m_document.ToString();
-            string basestr = base.ToString();
-            return String.Format("{0} ({1})", basestr, docstr);
+            return String.Format("{0} ({1})", base.ToString(), docstr);
         }
 
 		internal AdkAreaAttributeDatumEnumerator(AdkDocument document, AdkAreaAttributeDatum datum)

@@ -191,10 +191,8 @@ namespace Dravarel.AdkImp
 						flags = flags | 16u;
                     }
 					ViewGraphicsWindow* graphics = this.m_graphics;
-					int greeking;
 					bool textAsFormulas = m_settings.TextAsFormulas;
-					greeking = m_settings.Greeking;
-					Module1.dsh(graphics, greeking, textAsFormulas, false, flags);
+					Module1.dsh(graphics, m_settings.Greeking, textAsFormulas, false, flags);
 				}
 			}
 		}
@@ -301,15 +299,13 @@ namespace Dravarel.AdkImp
 		/// </summary>
 		private unsafe void releaseNativeOverlay()
 		{
-			NativeOverlay* nativeOverlay;
 			NativeOverlay* existing = this.nativeOverlay;
 			if (existing != null)
 			{
-				nativeOverlay = existing;
 				// The native teardown runs before the 136-byte block is freed, matching the
 				// allocation in getNativeOverlay.
-				Module1.dsq(nativeOverlay);
-				Module1.delete(nativeOverlay, 136uL);
+				Module1.dsq(existing);
+				Module1.delete(existing, 136uL);
 			}
 			// Cleared even when nothing was held, so a repeated call does nothing and never frees
 			// the block twice.
@@ -1018,10 +1014,8 @@ namespace Dravarel.AdkImp
 
         public sealed override string ToString()
         {
-			string baseText;
             string documentText = m_document.ToString();
-			baseText = base.ToString();
-			return string.Format("{0} ({1})", baseText, documentText);
+			return string.Format("{0} ({1})", base.ToString(), documentText);
         }
 
 		internal AdkVolumeAttributeDatumEnumerator(AdkDocument document, AdkVolumeAttributeDatum datum)
@@ -1042,9 +1036,7 @@ namespace Dravarel.AdkImp
 
         public sealed override string ToString()
         {
-			string baseText;
-			baseText = base.ToString();
-			return string.Format("{0}", baseText);
+			return string.Format("{0}", base.ToString());
         }
 
 		unsafe public object Current
@@ -1112,10 +1104,8 @@ namespace Dravarel.AdkImp
         /// </summary>
         public sealed override string ToString()
         {
-			string baseText;
 			string documentText = m_document.ToString();
-			baseText = base.ToString();
-			return string.Format("{0} ({1})", baseText, documentText);
+			return string.Format("{0} ({1})", base.ToString(), documentText);
         }
 
         internal AdkEnumerationAttributeDatumEnumerator(AdkDocument document, AdkEnumerationAttributeDatum datum)
@@ -1134,9 +1124,7 @@ namespace Dravarel.AdkImp
 
         public sealed override string ToString()
         {
-			string baseText;
-			baseText = base.ToString();
-			return string.Format("{0}", baseText);
+			return string.Format("{0}", base.ToString());
         }
 
         unsafe public object Current

@@ -17,8 +17,7 @@ namespace Dravarel.AdkImp
         public sealed override string ToString ()
         {
             string str1 = this.m_document.ToString();
-            string str2 = base.ToString();
-            return string.Format("{0} ({1})", (object) str2, (object) str1);
+            return string.Format("{0} ({1})", base.ToString(), str1);
         }
         internal AdkLengthAttributeDatumEnumerator  (AdkDocument document, AdkLengthAttributeDatum datum)
         {

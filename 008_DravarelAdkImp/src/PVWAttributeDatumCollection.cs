@@ -52,10 +52,9 @@ namespace Dravarel.AdkImp {
 
 		public sealed override string ToString() {
 			string value = this.m_attributed.ToString();
-			string text = base.ToString();
 			// The result reads as the base type text followed by the owner in brackets, for
 			// example "X (Y)".
-			return String.Format("{0} ({1})", text, value);
+			return String.Format("{0} ({1})", base.ToString(), value);
 		}
 
 		internal static unsafe AttributeDatum create(AdkDocument document, IAttributed parent, KRAttribute* rec) {
@@ -116,8 +115,7 @@ namespace Dravarel.AdkImp {
 
 		public sealed override string ToString() {
 			string value = this.m_attributed.ToString();
-			string text = base.ToString();
-			return String.Format("{0} ({1})", text, value);
+			return String.Format("{0} ({1})", base.ToString(), value);
 		}
 
 		// fields
