@@ -372,7 +372,7 @@ namespace Dravarel.AdkImp
         }
 
         /// <summary>Nothing native is held per wrapper: the record stays in its drawing.</summary>
-        void eef() { }
+        void ReleaseNative() { }
 
         static double toStored(int v) { return v; }
         static int fromStored(double s) { return (int)s; }
@@ -434,7 +434,7 @@ namespace Dravarel.AdkImp
         public override unsafe string MnemonicName { get { return Marshal.PtrToStringUni(m_attp->mnemonic); } }
 
         /// <summary>Frees the native copy of the attribute.</summary>
-        unsafe void eeg()
+        unsafe void ReleaseNative()
         {
             KRAttribute* attp = m_attp;
             m_attp = null;
@@ -469,7 +469,7 @@ namespace Dravarel.AdkImp
         }
 
         /// <summary>Nothing native is held per wrapper: the record stays in its drawing.</summary>
-        void eed() { }
+        void ReleaseNative() { }
 
         static double toStored(int v) { return v; }
         static int fromStored(double s) { return (int)s; }
@@ -531,7 +531,7 @@ namespace Dravarel.AdkImp
         public override unsafe string MnemonicName { get { return Marshal.PtrToStringUni(m_attp->mnemonic); } }
 
         /// <summary>Frees the native copy of the attribute.</summary>
-        unsafe void eee()
+        unsafe void ReleaseNative()
         {
             KRAttribute* attp = m_attp;
             m_attp = null;
@@ -954,7 +954,7 @@ namespace Dravarel.AdkImp
         }
 
         /// <summary>Nothing native is held per wrapper: the record stays in its drawing.</summary>
-        void eeb() { }
+        void ReleaseNative() { }
 
         public override int Count { get { return DatumRecords.Texts(m_document, m_rec).Count; } }
 
@@ -1054,7 +1054,7 @@ namespace Dravarel.AdkImp
         public override unsafe string MnemonicName { get { return Marshal.PtrToStringUni(m_attp->mnemonic); } }
 
         /// <summary>Frees the native copy of the attribute.</summary>
-        unsafe void eec()
+        unsafe void ReleaseNative()
         {
             KRAttribute* attp = m_attp;
             m_attp = null;

@@ -224,7 +224,7 @@ namespace Dravarel.AdkImp {
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
 			// As with the primitives, only the finalizer path runs cleanup.
 			if (!disposing)
-				eeb();
+				ReleaseNative();
 		}
 
 		// fields
@@ -400,7 +400,7 @@ namespace Dravarel.AdkImp {
 
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
 			if (!disposing)
-				eec();
+				ReleaseNative();
 		}
 
 		// fields
@@ -502,7 +502,7 @@ namespace Dravarel.AdkImp {
 
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
 			if (!disposing)
-				eed();
+				ReleaseNative();
 		}
 
 		// fields
@@ -689,7 +689,7 @@ namespace Dravarel.AdkImp {
 
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
 			if (!disposing)
-				eee();
+				ReleaseNative();
 		}
 
 		// fields
@@ -791,7 +791,7 @@ namespace Dravarel.AdkImp {
 
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
 			if (!disposing)
-				eef();
+				ReleaseNative();
 		}
 
 		// fields
@@ -975,7 +975,7 @@ namespace Dravarel.AdkImp {
 
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
 			if (!disposing)
-				eeg();
+				ReleaseNative();
 		}
 
 		// fields

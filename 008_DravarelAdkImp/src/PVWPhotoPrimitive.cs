@@ -126,7 +126,7 @@ namespace Dravarel.AdkImp {
 			// Cleanup runs only on the finalizer path. A call with disposing true does nothing
 			// here.
 			if (!disposing)
-				edy();
+				release();
 		}
 
 		// fields
@@ -249,7 +249,7 @@ namespace Dravarel.AdkImp {
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
 			// Only the finalizer triggers cleanup.
 			if (!disposing)
-				edz();
+				release();
 		}
 
 		// fields
@@ -371,7 +371,7 @@ namespace Dravarel.AdkImp {
 		protected virtual void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing) {
 			// Only the finalizer triggers cleanup.
 			if (!disposing)
-				eea();
+				release();
 		}
 
 		// fields

@@ -761,7 +761,7 @@ namespace Dravarel.AdkImp
 			m_parent = parent;
 		}
 		/// <summary>Nothing native is held per wrapper: the record stays in its drawing.</summary>
-		internal void edz() { }
+		internal void release() { }
 		public override string LinestyleName
 		{
 			get { return m_document.GetText(m_rec, "linestyle") ?? ""; }
@@ -802,7 +802,7 @@ namespace Dravarel.AdkImp
 			m_parent = parent;
 		}
 		/// <summary>Nothing native is held per wrapper: the record stays in its drawing.</summary>
-		internal void edy() { }
+		internal void release() { }
 		public override string LinestyleName
 		{
 			get { return m_document.GetText(m_rec, "linestyle") ?? ""; }
@@ -843,7 +843,7 @@ namespace Dravarel.AdkImp
 			m_parent = parent;
 		}
 		/// <summary>Nothing native is held per wrapper: the record stays in its drawing.</summary>
-		internal void eea() { }
+		internal void release() { }
 		public override string LinestyleName
 		{
 			get { return m_document.GetText(m_rec, "linestyle") ?? ""; }
