@@ -57,11 +57,11 @@ namespace Dravarel.AdkImp
 				&& MGD.isObjProxy(rec);
 		}
 		[HandleProcessCorruptedStateExceptions]
-		protected void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+		protected void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
 		{
 			// Only an explicit Dispose also clears the current object; the finalizer touches
 			// native memory only.
-			if (A_0)
+			if (disposing)
 			{
 				release2();
 			}

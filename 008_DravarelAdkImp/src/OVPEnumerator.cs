@@ -51,11 +51,11 @@ namespace Dravarel.AdkImp
 			return m_accessibility == RequiredAccessibility.AllowEditAccess && MGD.isPrimitiveProxy(rec);
 		}
 		[HandleProcessCorruptedStateExceptions]
-		protected void Dispose([MarshalAs(UnmanagedType.U1)] bool A_0)
+		protected void Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
 		{
 			// Explicit Dispose also drops the current primitive; the finalizer frees native memory
 			// only.
-			if (A_0)
+			if (disposing)
 			{
 				release2();
 			}
