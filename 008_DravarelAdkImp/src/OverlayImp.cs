@@ -57,7 +57,7 @@ namespace Dravarel.AdkImp
             {
                 if (null == this.graphics)
                 {
-                    Graphics _ = global::System.Drawing.Graphics.FromHdc((IntPtr)(void*)this.getNativeOverlay()->doGetHdc());
+                    Graphics _ = global::System.Drawing.Graphics.FromHdc((IntPtr)this.getNativeOverlay()->doGetHdc());
                     this.graphics = _;
                     // Set once when the Graphics is created; a new Graphics is made after each
                     // Render, so this runs again then.
@@ -140,8 +140,7 @@ namespace Dravarel.AdkImp
         [MethodImpl(MethodImplOptions.Synchronized)]
         public override void Draw(Dravarel.Adk.Polyline polyline, Pen pen, Dravarel.Adk.Transformation transform)
         {
-            Dravarel.Adk.Polyline transformed = polyline.Transform(transform);
-            Draw(transformed, pen);
+            Draw(polyline.Transform(transform), pen);
         }
         [MethodImpl(MethodImplOptions.Synchronized)]
         public override unsafe void Erase()
