@@ -30,14 +30,14 @@ namespace Dravarel.AdkImp
             HoverSnap;
 
         [SpecialName]
-        protected unsafe void raise_HoverSnap(SNAP* value0, int value1)
+        protected unsafe void raise_HoverSnap(SNAP* nativeSnap, int hoverSnapper)
         {
             // Copy the delegate first, so a handler removed on another thread between the null
             // check and the call cannot leave a null to invoke.
             HoverSnapHandler ev = HoverSnap;
 
             if (null != ev)
-                ev(value0, value1);
+                ev(nativeSnap, hoverSnapper);
         }
 
         public delegate void InformationMessage(string message);

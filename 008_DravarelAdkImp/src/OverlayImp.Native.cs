@@ -18,7 +18,7 @@ namespace Dravarel.AdkImp
         }
 
         /// <summary>Frees the invalidation adaptor; the kernel stopped calling it when its overlay went.</summary>
-        private unsafe void emj()
+        private unsafe void releaseInvalidatedSubscription()
         {
             InvalidatedOverlayAdaptor* adaptor = this.invalidatedSubscription;
             this.invalidatedSubscription = null;

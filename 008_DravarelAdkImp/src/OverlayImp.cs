@@ -19,14 +19,15 @@ namespace Dravarel.AdkImp
 
         /// <summary>
         /// Teardown order: handlers hear Disposed first, while the cached Graphics still exists,
-        /// then the Graphics is released, and only then is native cleanup run through emj.
+        /// then the Graphics is released, and only then is native cleanup run through
+        /// releaseInvalidatedSubscription.
         /// </summary>
         private void destroy()
         {
-            EventHandler _ = this.disposed;
-            if (_ != null)
+            EventHandler handler = this.disposed;
+            if (handler != null)
             {
-                _(this, EventArgs.Empty);
+                handler(this, EventArgs.Empty);
                 // Cleared after raising so a second destroy does not notify the same handlers
                 // twice.
                 this.disposed = null;
@@ -44,7 +45,7 @@ namespace Dravarel.AdkImp
                 this.invalidated = null;
             }
 
-            emj();
+            releaseInvalidatedSubscription();
         }
 
         public override event EventHandler Disposed { add { this.disposed = (EventHandler)Delegate.Combine(this.disposed, value); } remove { this.disposed = (EventHandler)Delegate.Remove(this.disposed, value); } }
@@ -57,11 +58,11 @@ namespace Dravarel.AdkImp
             {
                 if (null == this.graphics)
                 {
-                    Graphics _ = global::System.Drawing.Graphics.FromHdc((IntPtr)this.getNativeOverlay()->doGetHdc());
-                    this.graphics = _;
+                    Graphics created = global::System.Drawing.Graphics.FromHdc((IntPtr)this.getNativeOverlay()->doGetHdc());
+                    this.graphics = created;
                     // Set once when the Graphics is created; a new Graphics is made after each
                     // Render, so this runs again then.
-                    _.TextRenderingHint = TextRenderingHint.AntiAliasGridFit;
+                    created.TextRenderingHint = TextRenderingHint.AntiAliasGridFit;
                 }
                 return this.graphics;
             }
@@ -105,10 +106,10 @@ namespace Dravarel.AdkImp
         [MethodImpl(MethodImplOptions.Synchronized)]
         public override unsafe void Render()
         {
-            Graphics _ = this.graphics;
-            if (null != _)
+            Graphics cached = this.graphics;
+            if (null != cached)
             {
-                _.Dispose();
+                cached.Dispose();
                 this.graphics = null;
             }
             this.getNativeOverlay()->doRender();
@@ -230,7 +231,8 @@ namespace Dravarel.AdkImp
 
         /// <summary>
         /// Only a disposing call runs the full managed teardown; a finalizer call runs native
-        /// cleanup through emj alone, because other managed objects may already be finalized.
+        /// cleanup through releaseInvalidatedSubscription alone, because other managed objects
+        /// may already be finalized.
         /// </summary>
         [HandleProcessCorruptedStateExceptions]
         protected virtual void Dispose(bool disposing)
@@ -241,7 +243,7 @@ namespace Dravarel.AdkImp
             }
             else
             {
-                this.emj();
+                this.releaseInvalidatedSubscription();
             }
         }
         public sealed override void Dispose()
