@@ -44,10 +44,8 @@ namespace Dravarel.AdkImp
         /// </summary>
         public override int GetHashCode ()
         {
-            UInt64 rec = this.m_rec;
-
             return this.m_document.GetHashCode() ^
-                rec.GetHashCode();
+                this.m_rec.GetHashCode();
         }
 
         /// <summary>

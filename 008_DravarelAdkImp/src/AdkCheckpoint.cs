@@ -28,17 +28,15 @@ namespace Dravarel.AdkImp
 			{
 				return false;
 			}
-			AdkCheckpoint adkCheckpoint = (AdkCheckpoint)value;
 			// Two checkpoints are equal only when they are the same concrete type and hold the
 			// same native handle pointer.
-			return adkCheckpoint.m_pDms == m_pDms ? true : false;
+			return ((AdkCheckpoint)value).m_pDms == m_pDms ? true : false;
 		}
 
 		public override int GetHashCode()
 		{
 			// Hashes the handle pointer so the hash agrees with Equals.
-			IntPtr h = new IntPtr(m_pDms);
-			return h.GetHashCode();
+			return new IntPtr(m_pDms).GetHashCode();
 		}
 
 		private unsafe void DisposeInner()

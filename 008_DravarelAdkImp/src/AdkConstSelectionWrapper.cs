@@ -36,7 +36,7 @@ namespace Dravarel.AdkImp
             if (pThis != null)
             {
                 NativeConstSelection.Free(pThis);
-                AdkNative.delete((void*)pThis, (ulong)sizeof(NativeConstSelection));
+                AdkNative.delete(pThis, (ulong)sizeof(NativeConstSelection));
                 System.GC.RemoveMemoryPressure(sizeof(NativeConstSelection));
                 this.nativeData = null;
             }

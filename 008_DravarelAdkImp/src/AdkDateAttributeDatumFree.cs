@@ -48,8 +48,7 @@ namespace Dravarel.AdkImp
 					}
 					// Each stored value is a day count, with fractions, from 17 November 1858; for
 					// example 1.5 yields 18 November 1858 at noon.
-					double num2 = m_attp->parm.u.pn[(ulong)index];
-					return new DateTime(1858, 11, 17).AddDays(num2);
+					return new DateTime(1858, 11, 17).AddDays(m_attp->parm.u.pn[(ulong)index]);
 				}
 			}
 			set
@@ -102,8 +101,7 @@ namespace Dravarel.AdkImp
 			{
 				for (ulong num = 0uL; num < m_attp->hdr.numVal; num++)
 				{
-					double num2 = m_attp->parm.u.pn[num];
-					DateTime value = new DateTime(1858, 11, 17).AddDays(num2);
+					DateTime value = new DateTime(1858, 11, 17).AddDays(m_attp->parm.u.pn[num]);
 					// The destination must hold Count elements starting at index; nothing here
 					// checks its length.
 					array.SetValue(value, index + (int)num);
@@ -122,8 +120,7 @@ namespace Dravarel.AdkImp
 			{
 				for (ulong num = 0uL; num < m_attp->hdr.numVal; num++)
 				{
-					double num2 = m_attp->parm.u.pn[num];
-					if (new DateTime(1858, 11, 17).AddDays(num2) == value)
+					if (new DateTime(1858, 11, 17).AddDays(m_attp->parm.u.pn[num]) == value)
 					{
 						return (int)num;
 					}

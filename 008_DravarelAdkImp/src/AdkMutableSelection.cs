@@ -38,7 +38,7 @@ namespace Dravarel.AdkImp
 			if (ptr != null)
 			{
 				Module1.cjt(ptr);
-				Module1.delete((void*)ptr);
+				Module1.delete(ptr);
 				// 116 must match the amount added when this selection was allocated, or the
 				// collector's pressure estimate drifts.
 				GC.RemoveMemoryPressure(116L);
@@ -51,7 +51,7 @@ namespace Dravarel.AdkImp
 			if (ptr != null)
 			{
 				Module1.cjt(ptr);
-				Module1.delete((void*)ptr);
+				Module1.delete(ptr);
 				GC.RemoveMemoryPressure(116L);
 			}
 		}

@@ -27,14 +27,14 @@ namespace Dravarel.AdkImp
 				OVPEnum* tmpenum = m_ovpEnum;
 				m_ovpEnum = null;
 				MGD.destroyOVPEnum(tmpenum);
-				MGD.delete((void*) tmpenum, 352);
+				MGD.delete(tmpenum, 352);
 			}
 			if (m_filter2 != null)
 			{
 				SetEditRange* tmpfilter = m_filter2;
 				m_filter2 = null;
 				MGD.destroySetEditRange(tmpfilter);
-				MGD.delete((void*) tmpfilter, 64);
+				MGD.delete(tmpfilter, 64);
 			}
 		}
 		void release2()

@@ -32,10 +32,9 @@ namespace Dravarel.AdkImp
             int width = Module1.GetDeviceCaps(hdc, 112);
             int height = Module1.GetDeviceCaps(hdc, 113);
 
-            IntPtr rawHdc = new global::System.IntPtr(hdc);
             // The HDC is released before TransformPoints, because a Graphics cannot be used while
             // its HDC is held.
-            g.ReleaseHdc(rawHdc);
+            g.ReleaseHdc(new global::System.IntPtr(hdc));
             PointF[] ptfa = new PointF[] { new PointF(-width, -height) };
             g.TransformPoints(global::System.Drawing.Drawing2D.CoordinateSpace.World, global::System.Drawing.Drawing2D.CoordinateSpace.Device, ptfa);
 
@@ -54,8 +53,7 @@ namespace Dravarel.AdkImp
             int offsetX = Module1.GetDeviceCaps(hdc, 112);
             int offsetY = Module1.GetDeviceCaps(hdc, 113);
 
-            IntPtr rawHdc = new global::System.IntPtr(hdc);
-            g.ReleaseHdc(rawHdc);
+            g.ReleaseHdc(new global::System.IntPtr(hdc));
             PointF[] ptfa = new PointF[] {
                 new PointF(-offsetX, -offsetY),
                 new PointF(width - offsetX, height - offsetY)
@@ -63,7 +61,7 @@ namespace Dravarel.AdkImp
             g.TransformPoints(global::System.Drawing.Drawing2D.CoordinateSpace.Page, global::System.Drawing.Drawing2D.CoordinateSpace.Device, ptfa);
             // Size comes from the difference of the transformed corners, so page units and scale
             // carry through.
-            return new RectangleF(ptfa[0], new SizeF((float)(ptfa[1].X - ptfa[0].X), (float)(ptfa[1].Y - ptfa[0].Y)));
+            return new RectangleF(ptfa[0], new SizeF(ptfa[1].X - ptfa[0].X, ptfa[1].Y - ptfa[0].Y));
         }
     }
 }
