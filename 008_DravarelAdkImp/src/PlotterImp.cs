@@ -29,13 +29,13 @@ namespace Dravarel.AdkImp
         public static unsafe PointF PaperOrigin(Graphics g)
         {
             DeviceContextHandle* hdc = (DeviceContextHandle*)g.GetHdc().ToPointer();
-            int width = Module1.GetDeviceCaps(hdc, 112);
-            int height = Module1.GetDeviceCaps(hdc, 113);
+            int offsetX = Module1.GetDeviceCaps(hdc, 112);
+            int offsetY = Module1.GetDeviceCaps(hdc, 113);
 
             // The HDC is released before TransformPoints, because a Graphics cannot be used while
             // its HDC is held.
             g.ReleaseHdc(new global::System.IntPtr(hdc));
-            PointF[] ptfa = new PointF[] { new PointF(-width, -height) };
+            PointF[] ptfa = new PointF[] { new PointF(-offsetX, -offsetY) };
             g.TransformPoints(global::System.Drawing.Drawing2D.CoordinateSpace.World, global::System.Drawing.Drawing2D.CoordinateSpace.Device, ptfa);
 
             return ptfa[0];
