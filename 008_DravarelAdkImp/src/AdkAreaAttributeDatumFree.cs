@@ -49,7 +49,7 @@ namespace Dravarel.AdkImp
 
                         // Area uses the square of the length factor, 0.0001 squared is 0.00000001,
                         // so a stored 300000000 becomes 3.0.
-                        return (double)m_attp->element[i] * (0.00000001);
+                        return m_attp->element[i] * (0.00000001);
                     }
                 }
             }
@@ -91,7 +91,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        double j = (double)m_attp->element[i] * (0.00000001);
+                        double j = m_attp->element[i] * (0.00000001);
                         if (j == value)
                             return true;
                     }
@@ -112,7 +112,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        array.SetValue((double)m_attp->element[i] * (0.00000001), (Int32)((UInt64)index + i));
+                        array.SetValue(m_attp->element[i] * (0.00000001), (Int32)((UInt64)index + i));
                     }
                 }
             }
@@ -133,7 +133,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        double j = (double)m_attp->element[i] * (0.00000001);
+                        double j = m_attp->element[i] * (0.00000001);
                         if (j == value)
                             return (int)i;
                     }

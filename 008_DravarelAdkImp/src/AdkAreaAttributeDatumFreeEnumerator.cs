@@ -15,8 +15,7 @@ namespace Dravarel.AdkImp
 
         public sealed override string ToString ()
         {
-            string s = base.ToString ();
-            return string.Format("{0}", s);
+            return string.Format("{0}", base.ToString ());
         }
         /** %jadoc{enum}
  * @yield	"%Area"

@@ -12,8 +12,7 @@ namespace Dravarel.AdkImp
 
         public sealed override string ToString ()
         {
-            string s = base.ToString ();
-            return string.Format("{0}", s);
+            return string.Format("{0}", base.ToString ());
         }
         /// <summary>
         /// Reads the stored double and converts it to a nullable DateTime inside the document lock.

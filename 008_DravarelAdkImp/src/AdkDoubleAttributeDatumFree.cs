@@ -47,7 +47,7 @@ namespace Dravarel.AdkImp
                         if (i >= m_attp->count)
                             throw new ArgumentOutOfRangeException();
 
-                        return (double)m_attp->element[i];
+                        return m_attp->element[i];
                     }
                 }
             }
@@ -93,8 +93,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        double j = (double)m_attp->element[i];
-                        if (j == value)
+                        if (m_attp->element[i] == value)
                             return true;
                     }
                     return false;
@@ -114,7 +113,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        array.SetValue((double)m_attp->element[i], (Int32)((UInt64)index + i));
+                        array.SetValue(m_attp->element[i], (Int32)((UInt64)index + i));
                     }
                 }
             }
@@ -135,8 +134,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        double j = (double)m_attp->element[i];
-                        if (j == value)
+                        if (m_attp->element[i] == value)
                             return (int)i;
                     }
                     return -1;

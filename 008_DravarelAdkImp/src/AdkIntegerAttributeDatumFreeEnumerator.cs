@@ -15,8 +15,7 @@ namespace Dravarel.AdkImp
 
         public sealed override string ToString ()
         {
-            string s = base.ToString ();
-            return string.Format("{0}", s);
+            return string.Format("{0}", base.ToString ());
         }
         public Object Current { get {
             // The lock is released on exit from the using block, including when the read throws.

@@ -49,7 +49,7 @@ namespace Dravarel.AdkImp
 
                         // Stored values are scaled by 0.0001 to user units, for example 25000
                         // becomes 2.5.
-                        return (double)m_attp->element[i] * (0.0001);
+                        return m_attp->element[i] * (0.0001);
                     }
                 }
             }
@@ -91,7 +91,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        double j = (double)m_attp->element[i] * (0.0001);
+                        double j = m_attp->element[i] * (0.0001);
                         if (j == value)
                             return true;
                     }
@@ -112,7 +112,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        array.SetValue((double)m_attp->element[i] * (0.0001), (Int32)((UInt64)index + i));
+                        array.SetValue(m_attp->element[i] * (0.0001), (Int32)((UInt64)index + i));
                     }
                 }
             }
@@ -133,7 +133,7 @@ namespace Dravarel.AdkImp
                 {
                     for (UInt64 i = 0; i < m_attp->count; ++i)
                     {
-                        double j = (double)m_attp->element[i] * (0.0001);
+                        double j = m_attp->element[i] * (0.0001);
                         if (j == value)
                             return (int)i;
                     }
