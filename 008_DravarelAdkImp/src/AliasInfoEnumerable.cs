@@ -44,7 +44,7 @@ namespace Dravarel.AdkImp
             // The lock is disposed when this method returns, so the enumerator receives it only
             // during construction.
             using (DocInterlock lock1 = new DocInterlock(this.m_document, false, false))
-                return (System.Collections.Generic.IEnumerator<Dravarel.Adk.Alias>) new AliasInfoEnumerator (this.m_document, lock1, this.m_aliasSearchPattern, this.m_aliasType);
+                return new AliasInfoEnumerator (this.m_document, lock1, this.m_aliasSearchPattern, this.m_aliasType);
         }
     }
 }
