@@ -31,7 +31,7 @@ namespace Dravarel.AdkImp
             this.Dispose(false);
         }
 
-        private unsafe void eor()
+        private unsafe void releasePhase()
         {
             if (this.m_phPhase != null)
             {

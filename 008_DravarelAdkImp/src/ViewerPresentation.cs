@@ -12,12 +12,12 @@ namespace Dravarel.AdkImp
     public partial class ViewerPresentation : Dravarel.Adk.Presentation, System.IDisposable
     {
         /// <summary>
-        /// Disposing and finalizer paths both end in eor, so the native cleanup is the same either
-        /// way.
+        /// Disposing and finalizer paths both end in releasePhase, so the native cleanup is the same
+        /// either way.
         /// </summary>
         private unsafe void destroy()
         {
-            this.eor();
+            this.releasePhase();
         }
 
         /// <summary>
@@ -38,7 +38,7 @@ namespace Dravarel.AdkImp
             }
             else
             {
-                this.eor();
+                this.releasePhase();
             }
         }
         public void Dispose()
