@@ -333,8 +333,7 @@ namespace Dravarel.MicroGDSHost {
 			setup.ApplicationName = d.Name;
 			// A null thread records this as a plug-in domain, which domainForDirectory can reuse
 			// and PurgeClosedDocuments visits.
-			AppDomain ad = recordApplication(createDomainWithHostSession(setup), null);
-			return ad.Id;
+			return recordApplication(createDomainWithHostSession(setup), null).Id;
 		}
 
 		/// <summary>
