@@ -118,7 +118,7 @@ namespace Dravarel.MGDS
 		{
 			// The message text comes from VelvovoMessage; no per-call error detail is captured, so
 			// ErrorOccurred on these exceptions always returns false.
-			throw new CFException(VelvovoMessage.velvovoMsg(214u),fn);
+			throw new CFException(VelvovoMessage.velvovoMsg(VelvovoMessage.IDS_VELVOVO_CADFILER_APP_ERROR),fn);
 		}
 
 		#region "Graphics" 		

@@ -38,10 +38,10 @@ namespace Dravarel.MGDS
         Conv.Ret ret = (Conv.Ret)MCad.CadConvStartEx(sessionID, Conv.Ref.RefCount, timeout);
         // A result of 0 means failure and Timeout means no connection was made in time, and each
         // raises its own message.
-        if (ret == 0 || ret == Conv.Ret.Timeout)
+        if (ret == Conv.Ret.Fail || ret == Conv.Ret.Timeout)
         {
           Cad.ApiErrorException("Conversation.Start",
-                                (ret == 0 ? VelvovoMessage.IDS_VELVOVO_CADLINK_CONVSTARTFAIL
+                                (ret == Conv.Ret.Fail ? VelvovoMessage.IDS_VELVOVO_CADLINK_CONVSTARTFAIL
                                           : VelvovoMessage.IDS_VELVOVO_CADLINK_CONVSTARTTIMEOUT));
         }
         _started = true;

@@ -175,7 +175,7 @@ namespace Dravarel.MGDS
             if (MCad.CadGetErrorTextWF(sb, sb.Capacity) != 0)
                 msg = sb.ToString();
             else
-                msg = VelvovoMessage.velvovoMsg(215);
+                msg = VelvovoMessage.velvovoMsg(VelvovoMessage.IDS_VELVOVO_CADLINK_APP_ERROR);
 
             // msg can only be empty here if the text call succeeded but returned nothing. An
             // velvovoErrNum of 0 gives no substitute, so msg stays empty for the checks below.
@@ -210,7 +210,7 @@ namespace Dravarel.MGDS
                 // Reached when always is true, the text call succeeded with empty text, and
                 // velvovoErrNum was 0.
                 if (msg.Length == 0)
-                    msg = VelvovoMessage.velvovoMsg(215);   // "undefined error"
+                    msg = VelvovoMessage.velvovoMsg(VelvovoMessage.IDS_VELVOVO_CADLINK_APP_ERROR);   // "undefined error"
 
                 // fn names the public wrapper, such as "Cad.CanUndo", so the exception identifies
                 // the entry point that failed.
@@ -228,7 +228,7 @@ namespace Dravarel.MGDS
         {
             // Always throws, with an empty error-code array because no native call was made.
             // Message 216 is formatted with the parameter name as its argument.
-            throw new CadException(String.Format(VelvovoMessage.velvovoMsg(216), arrayParam),
+            throw new CadException(String.Format(VelvovoMessage.velvovoMsg(VelvovoMessage.IDS_VELVOVO_CADLINK_ARRAY_ERROR), arrayParam),
                                    fn, new int[0]);
         }
 
