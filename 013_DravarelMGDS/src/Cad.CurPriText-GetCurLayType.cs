@@ -813,9 +813,9 @@ namespace Dravarel.MGDS
         public static DocViewType DocGetViewType()
         {
             MCad.CadClearErrors();
-            // The native enum result is cast to int so that zero can be tested as failure. As a
+            // The native result is tested for zero as failure before it becomes a DocViewType. As a
             // result, a DocViewType member whose value is 0 is never returned from here.
-            int rc = (int)MCad.CadDocGetViewType();
+            int rc = MCad.CadDocGetViewType();
             if (rc == 0) ApiErrorException("Cad.DocGetViewType");
             return (DocViewType)rc;
         }
