@@ -175,18 +175,18 @@ Friend Class frmMain
             m.Y = m.Y * r
         End If
         ' 四半 uses square tiles with equal joints.
-        If Val(CStr(MejiType.SelectedIndex)) = 2 Then
+        If Val(CStr(MejiType.SelectedIndex)) = SIHAN Then
             t.Y = t.X
             m.Y = m.X
         End If
         ' やはず張り uses one joint size in both directions.
-        If Val(CStr(MejiType.SelectedIndex)) = 6 Then
+        If Val(CStr(MejiType.SelectedIndex)) = YAHAZUBARI Then
             m.Y = m.X
         End If
         ' やはず tiles lie at 45 degrees and can reach 2·cos45·max(t) past the start point, so the
         ' box grows by that amount on each side. For a 100 by 50 tile this is about 141.4. min and
         ' max are ByRef, so the caller's vectors grow too.
-        If Val(CStr(MejiType.SelectedIndex)) = 6 Then
+        If Val(CStr(MejiType.SelectedIndex)) = YAHAZUBARI Then
             min.x = min.x - 2 * Math.Cos(45 * Math.PI / 180) * RetMax(t.X, t.Y)
             min.y = min.y - 2 * Math.Cos(45 * Math.PI / 180) * RetMax(t.X, t.Y)
             max.x = max.x + 2 * Math.Cos(45 * Math.PI / 180) * RetMax(t.X, t.Y)
@@ -201,11 +201,11 @@ Friend Class frmMain
         '//--------------------------------------
         While p1.x > min.x
             Select Case Val(CStr(MejiType.SelectedIndex))
-                Case 2, 6
+                Case SIHAN, YAHAZUBARI
                     p1.x = p1.x - 2 * Math.Cos(45 * Math.PI / 180) * (t.X + m.X)
-                Case 5
+                Case TATEBARICHIDORI
                     p1.x = p1.x - 2 * (t.Y + m.Y)
-                Case 3, 4
+                Case TATEIMO, TATEMABUMI
                     p1.x = p1.x - (t.Y + m.Y)
                 Case Else
                     p1.x = p1.x - (t.X + m.X)
@@ -218,13 +218,13 @@ Friend Class frmMain
         '//--------------------------------------
         While p1.y > min.y
             Select Case Val(CStr(MejiType.SelectedIndex))
-                Case 2, 6
+                Case SIHAN, YAHAZUBARI
                     p1.y = p1.y - 2 * Math.Cos(45 * Math.PI / 180) * (t.Y + m.Y)
-                Case 1
+                Case YABURE
                     p1.y = p1.y - 2 * (t.Y + m.Y)
-                Case 5, 3
+                Case TATEBARICHIDORI, TATEIMO
                     p1.y = p1.y - (t.X + m.X)
-                Case 4
+                Case TATEMABUMI
                     p1.y = p1.y - 2 * (t.X + m.X)
                 Case Else
                     p1.y = p1.y - (t.Y + m.Y)
@@ -233,19 +233,19 @@ Friend Class frmMain
         ' Each layout routine stops once its next row or column would start past this corner.
         VectorSet(p2, max.x, max.y, 0)
         Select Case Val(CStr(MejiType.SelectedIndex))
-            Case 0
+            Case TOOSI
                 Tile_TOOSHI(d, p1, p2, t, m, g)
-            Case 1
+            Case YABURE
                 Tile_YABURE(d, p1, p2, t, m, g)
-            Case 2
+            Case SIHAN
                 Tile_SIHAN(d, p1, p2, t, m, g)
-            Case 3
+            Case TATEIMO
                 Tile_TATEIMO(d, p1, p2, t, m, g)
-            Case 4  '縦張り馬踏み
+            Case TATEMABUMI  '縦張り馬踏み
                 Tile_TATEMABUMI(d, p1, p2, t, m, g)
-            Case 5
+            Case TATEBARICHIDORI
                 Tile_TATEBARICHIDORI(d, p1, p2, t, m, g)
-            Case 6
+            Case YAHAZUBARI
                 Tile_YAHAZUBARI(d, p1, p2, t, m, g)
         End Select
     End Sub
@@ -434,7 +434,7 @@ Friend Class frmMain
 
     Private Sub MejiSizeTate_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MejiSizeTate.Leave
         ' For 四半 and やはず張り the horizontal joint always equals the vertical one.
-        If MejiType.SelectedIndex = 2 Or MejiType.SelectedIndex = 6 Then
+        If MejiType.SelectedIndex = SIHAN Or MejiType.SelectedIndex = YAHAZUBARI Then
             MejiSizeYoko.Text = MejiSizeTate.Text
         End If
         ' The preview is redrawn only when the value differs from the one the box had on entry.
@@ -481,12 +481,12 @@ Friend Class frmMain
         ' 四半 locks both Yoko boxes to the Tate values. やはず張り locks only the joint. Other patterns
         ' leave both boxes free.
         Select Case MejiType.SelectedIndex
-            Case 2
+            Case SIHAN
                 TileSizeYoko.Text = TileSizeTate.Text
                 MejiSizeYoko.Text = MejiSizeTate.Text
                 TileSizeYoko.Enabled = False
                 MejiSizeYoko.Enabled = False
-            Case 6
+            Case YAHAZUBARI
                 MejiSizeYoko.Text = MejiSizeTate.Text
                 TileSizeYoko.Enabled = True
                 MejiSizeYoko.Enabled = False
@@ -822,12 +822,12 @@ NEXTROW:
             UnRedraw = 1
             ChangeTileSize()
             Select Case MejiType.SelectedIndex
-                Case 2
+                Case SIHAN
                     UnRedraw = 1
                     TileSizeYoko.Text = TileSizeTate.Text
                     UnRedraw = 1
                     MejiSizeYoko.Text = MejiSizeTate.Text
-                Case 6
+                Case YAHAZUBARI
                     UnRedraw = 1
                     MejiSizeYoko.Text = MejiSizeTate.Text
             End Select
@@ -843,12 +843,12 @@ NEXTROW:
             UnRedraw = 1
             ChangeTileSize()
             Select Case MejiType.SelectedIndex
-                Case 2
+                Case SIHAN
                     UnRedraw = 1
                     TileSizeYoko.Text = TileSizeTate.Text
                     UnRedraw = 1
                     MejiSizeYoko.Text = MejiSizeTate.Text
-                Case 6
+                Case YAHAZUBARI
                     UnRedraw = 1
                     MejiSizeYoko.Text = MejiSizeTate.Text
             End Select
@@ -898,7 +898,7 @@ NEXTROW:
             TileSizeTate_Enter(TileSizeTate, New System.EventArgs())
         Else
             ' 四半 keeps tiles square.
-            If MejiType.SelectedIndex = 2 Then
+            If MejiType.SelectedIndex = SIHAN Then
                 TileSizeYoko.Text = TileSizeTate.Text
             End If
             If TileSizeTateOld <> Val(TileSizeTate.Text) Then
