@@ -61,56 +61,56 @@ Friend Class frmMain
     Private Sub ChangeTileSize()
         ' In Visual Basic True is -1, so Checked + 1 is 0 for exterior tiles and 1 for interior
         ' ones. SetObjectName uses the same sum as the row of TileSizeText.
-        If TileEx.Checked + 1 = 0 Then
+        If TileEx.Checked + 1 = EXTERIOR Then
             Select Case TileType.SelectedIndex
-                Case 0
+                Case KOGUCHIHIRA
                     TileSizeTate.Text = "108.0"
                     TileSizeYoko.Text = "60.0"
                     MejiSizeTate.Text = "8.0"
                     MejiSizeYoko.Text = "8.0"
-                Case 1
+                Case BORDER
                     TileSizeTate.Text = "227.0"
                     TileSizeYoko.Text = "30.0"
                     MejiSizeTate.Text = "10.0"
                     MejiSizeYoko.Text = "10.0"
-                Case 2
+                Case NICHOUGAKE
                     TileSizeTate.Text = "227.0"
                     TileSizeYoko.Text = "60.0"
                     MejiSizeTate.Text = "10.0"
                     MejiSizeYoko.Text = "10.0"
-                Case 3
+                Case SANCHOUGAKE
                     TileSizeTate.Text = "227.0"
                     TileSizeYoko.Text = "90.0"
                     MejiSizeTate.Text = "10.0"
                     MejiSizeYoko.Text = "10.0"
-                Case 4
+                Case YONCHOUGAKE
                     TileSizeTate.Text = "227.0"
                     TileSizeYoko.Text = "120.0"
                     MejiSizeTate.Text = "10.0"
                     MejiSizeYoko.Text = "10.0"
                 ' The last entry is the free setting. It writes nothing, so the sizes the user
                 ' typed are kept.
-                Case 5
+                Case E_FREESIZE
                     'フリー設定
             End Select
         Else
             Select Case TileType.SelectedIndex
-                Case 0
+                Case K75
                     TileSizeTate.Text = "73.2"
                     TileSizeYoko.Text = "73.2"
                     MejiSizeTate.Text = "1.8"
                     MejiSizeYoko.Text = "1.8"
-                Case 1
+                Case K100
                     TileSizeTate.Text = "97.7"
                     TileSizeYoko.Text = "97.7"
                     MejiSizeTate.Text = "2.3"
                     MejiSizeYoko.Text = "2.3"
-                Case 2
+                Case K150
                     TileSizeTate.Text = "148.0"
                     TileSizeYoko.Text = "148.0"
                     MejiSizeTate.Text = "2.0"
                     MejiSizeYoko.Text = "2.0"
-                Case 3
+                Case I_FREESIZE
                     'フリー設定
             End Select
         End If
@@ -142,9 +142,9 @@ Friend Class frmMain
         ' Exterior tiles start on the first entry. Interior tiles start on the second, the 100mm
         ' square.
         If TileEx.Checked Then
-            TileType.SelectedIndex = 0
+            TileType.SelectedIndex = KOGUCHIHIRA
         Else
-            TileType.SelectedIndex = 1
+            TileType.SelectedIndex = K100
         End If
     End Sub
 
@@ -550,9 +550,9 @@ Friend Class frmMain
     ''' </summary>
     Private Sub SetTileStyleFree()
 		If TileEx.Checked Then
-			TileType.SelectedIndex = 5
+			TileType.SelectedIndex = E_FREESIZE
 		Else
-			TileType.SelectedIndex = 3
+			TileType.SelectedIndex = I_FREESIZE
 		End If
 	End Sub
 
