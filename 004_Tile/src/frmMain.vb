@@ -166,7 +166,7 @@ Friend Class frmMain
         m.Y = Val(MejiSizeYoko.Text)
         ' The preview is scaled so that one tile plus one joint along X is 300 units. For example,
         ' 97.7 and 2.3 give r = 3, so the tile becomes 293.1 and the joint 6.9.
-        If d = 0 Then
+        If d = D_SAMPLE Then
             Dim r As Double
             r = 300 / (t.X + m.X)
             t.X = t.X * r
@@ -261,17 +261,17 @@ Friend Class frmMain
         Dim i As Short
         Dim Follow As Dravarel.MgFuncs.LinePoint
 
-        If d = 1 Then
+        If d = D_GDS Then
             Cad.MoveTo(cv(1))
             For i = 2 To 4
                 Cad.LineTo(cv(i))
             Next
             Cad.LineTo(cv(1))
             PrimNum = PrimNum + 1
-            If PrimNum > 4096 And d = 1 Then
+            If PrimNum > 4096 And d = D_GDS Then
                 ChangeObject()
             End If
-        ElseIf d = 2 Then
+        ElseIf d = D_SEG Then
             Dim pnts As New List(Of Vector2D)
             pnts.Add(New Vector2D(cv(1).x, cv(1).y))
             For i = 2 To 4
@@ -524,7 +524,7 @@ Friend Class frmMain
         VectorSet(max, 2040, 1545, 0)
         ' The base point is the top-left corner, (0, 1545).
         VectorSet(pnt, min.x, max.y, min.z)
-        Call Display_Tile(0, min, max, pnt, g)
+        Call Display_Tile(D_SAMPLE, min, max, pnt, g)
         UnRedraw = 0
     End Sub
 
@@ -1081,7 +1081,7 @@ NEXTROW:
         TileSeg.Clear()
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         ' Mode 2 only collects outlines, so no graphics object is needed.
-        Call Display_Tile(2, p0, p1, cvTilePos, Nothing)
+        Call Display_Tile(D_SEG, p0, p1, cvTilePos, Nothing)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         '//--------------------------------------
         '// プリミティブの外にはみ出た部分をカットして
