@@ -113,11 +113,11 @@ Module afuncs
     End Function
 
     ''' <summary>
-    ''' Only pv_Renamed is written; X and Y are read even though they are passed ByRef.
+    ''' Only pv is written; X and Y are read even though they are passed ByRef.
     ''' </summary>
-    Public Sub PVectorSet(ByRef pv_Renamed As PVector, ByRef X As Double, ByRef Y As Double)
-        pv_Renamed.X = X
-        pv_Renamed.Y = Y
+    Public Sub PVectorSet(ByRef pv As PVector, ByRef X As Double, ByRef Y As Double)
+        pv.X = X
+        pv.Y = Y
     End Sub
 
     Public Sub VectorSet(ByRef v As Cad.Vector, ByRef X As Double, ByRef Y As Double, ByRef Z As Double)

@@ -384,23 +384,23 @@ EndCheck:
     '----------------------------------------------------
     '　任意の文字列を取り出す。
     '----------------------------------------------------
-    Public Shared Function IfxStrCutAway(ByRef InputString_Renamed As String, ByRef KeyString As String, ByRef KeyStringIndex As Short, ByRef OutputString As String) As Integer
+    Public Shared Function IfxStrCutAway(ByRef InputString As String, ByRef KeyString As String, ByRef KeyStringIndex As Short, ByRef OutputString As String) As Integer
 
 
         Dim KeyPosition() As Integer
-        Dim MaxLen As Integer           'InputString_Renamed長
+        Dim MaxLen As Integer           'InputString長
         Dim FindPosition As Integer  '指定文字発見位置
         Dim SearchStart As Integer   '文字列検索開始位置
         Dim findcount As Integer    '指定文字検出数
         ' Any runtime error jumps to EndError, which returns 0 and leaves OutputString unchanged.
         On Error GoTo EndError
-        MaxLen = Len(InputString_Renamed) '渡された文字列長を取得
+        MaxLen = Len(InputString) '渡された文字列長を取得
         SearchStart = 1
         findcount = 0
         Do
             findcount = findcount + 1
             ReDim Preserve KeyPosition(findcount)
-            FindPosition = InStr(SearchStart, InputString_Renamed, KeyString) '指定文字の位置を検出
+            FindPosition = InStr(SearchStart, InputString, KeyString) '指定文字の位置を検出
             If FindPosition <= SearchStart Then
                 Exit Do
             End If
@@ -408,7 +408,7 @@ EndCheck:
             SearchStart = FindPosition
         Loop Until SearchStart > MaxLen
         ' KeyPosition(1) holds the first match, e.g. "AB,CD" with key "," and index 1 gives "AB".
-        OutputString = Left(InputString_Renamed, KeyPosition(KeyStringIndex) - 1)
+        OutputString = Left(InputString, KeyPosition(KeyStringIndex) - 1)
         ' -1 signals that OutputString was set.
         Return (-1)
 
