@@ -486,19 +486,19 @@ Friend Class Win32API
   Private Shared Function GetWindows(ByVal hWnd As IntPtr, ByVal lParam As Integer) As Boolean
 
     Dim rc As Integer = -1
-    Dim tId As Integer = Nothing
-    Dim lId As Integer = Nothing
+    Dim processId As Integer = Nothing
+    Dim threadId As Integer = Nothing
 
     'Windowの処理
     Dim buffer As System.Text.StringBuilder = Nothing
     Dim sClass As System.Text.StringBuilder = Nothing
 
     'スレッドIDプロセスID
-    lId = GetWindowThreadProcessId(hWnd, tId)
+    threadId = GetWindowThreadProcessId(hWnd, processId)
 
     ' The value passed to EnumWindows as the session ID is compared with the process ID, so only
     ' windows of that process are examined.
-    If tId.Equals(lParam) Then
+    If processId.Equals(lParam) Then
 
       buffer = New System.Text.StringBuilder(256)
       ' Titles longer than the buffer are cut short, which still leaves the prefix for StartsWith.
@@ -524,7 +524,7 @@ Friend Class Win32API
 
             'MasterHandleを取得する
             s_gdsWindowHandle = hWnd
-            s_gdsThreadId = lId
+            s_gdsThreadId = threadId
 
             ' Returning False stops EnumWindows, so the first window of the process whose title
             ' starts with "MicroGDS" is the one kept.
