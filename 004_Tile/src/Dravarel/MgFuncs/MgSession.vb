@@ -293,7 +293,7 @@ Namespace Dravarel.MgFuncs
 Friend Class Win32API
 
   Private Declare Function EnumWindows Lib "user32.dll" _
-(ByVal x As EnumWindowsProc, ByVal y As Integer) As Integer
+(ByVal lpEnumFunc As EnumWindowsProc, ByVal lParam As Integer) As Integer
 
   Private Declare Function GetWindowThreadProcessId Lib "user32.dll" _
       (ByVal hWnd As IntPtr, ByRef lpdwProcessId As Integer) As Integer
