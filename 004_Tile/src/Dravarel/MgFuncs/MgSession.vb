@@ -506,14 +506,14 @@ Friend Class Win32API
 
       ' A zero length means the window has no title or the call failed; such windows are skipped
       ' and enumeration goes on.
-      If rc = CType(0, Short) Then
+      If rc = 0 Then
         'ウィンドウの文字列が取得できない。
       Else
         'クラスの取得
         sClass = New System.Text.StringBuilder(256)
         rc = GetClassName(hWnd, sClass, 256)
 
-        If rc = CType(0, Short) Then
+        If rc = 0 Then
           'クラスの文字列が取得できない。
         Else
           Dim strWindowsName As String
