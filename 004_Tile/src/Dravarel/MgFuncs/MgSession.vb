@@ -164,11 +164,7 @@ Public NotInheritable Class MgSession
   ''' <remarks></remarks>
   Public Shared Function SetActiveMicroGDSWindow() As Boolean
 
-    Dim bolRet As Boolean
-
-    bolRet = ActiveMgWindow(mg_WindowHandle)
-
-    Return bolRet
+    Return ActiveMgWindow(mg_WindowHandle)
 
   End Function
 
