@@ -206,13 +206,13 @@ Module EXPORT
         '============================================================================
         ' Exports all layers to *.bif or *.aif
         '============================================================================
-        Dim doArc As String
+        Dim file_ext As String
         If GDSExportFrm.DefInstance.AsciiExportChk.CheckState = 0 Then
-            doArc = ".bif"
+            file_ext = ".bif"
         Else
-            doArc = ".aif"
+            file_ext = ".aif"
         End If
-        debug_msg(1, "Exporting selected layers as " & doArc & " files.")
+        debug_msg(1, "Exporting selected layers as " & file_ext & " files.")
 
         debug_msg(2, "Creating temporary window")
 
@@ -240,7 +240,7 @@ Module EXPORT
                     ZoomExtents()
                     GetZoomArea(minx, miny, maxx, maxy)
                     ' export the layer as bif file
-                    ExportView(td_path & layer_list(layer_item).f_name & doArc, "")
+                    ExportView(td_path & layer_list(layer_item).f_name & file_ext, "")
 
                     ' Removing the layer after its export keeps it out of the next layer's file.
                     DeleteLayer(layer_list(layer_item).layer_number, 2)
