@@ -109,7 +109,6 @@ Partial Friend Class frmMain
 	End Sub
 	
 	Private Sub ToCad_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ToCad.Click
-		Dim OblongHole As Boolean
 		Dim MullionWid As Double
 		Dim Bulge As Double
 		Dim RectPoint As Global.Dravarel.MGDS.Cad.Vector
@@ -148,8 +147,7 @@ Partial Friend Class frmMain
                 Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             GoTo ExitP
         End Try
-		OblongHole = Dravarel.MgFuncs.MgCommon.ifuncCheckStyle()
-		If Not OblongHole Then
+		If Not Dravarel.MgFuncs.MgCommon.ifuncCheckStyle() Then
             Enabled = True
 			ifuncAppActivate()
             MessageBox.Show("線・文字スタイルの取り込みに失敗しました。", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
