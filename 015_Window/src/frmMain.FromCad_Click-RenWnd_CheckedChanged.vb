@@ -257,13 +257,13 @@ subexit:
     End Sub
 
     Private Sub Houdate_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Houdate.Enter
-        Dim WndWidLen As Integer
+        Dim SelLen As Integer
 
         ' The value on entry lets Leave skip validation when nothing changed.
         HoudateOld = Val(Trim(Houdate.Text))
-        WndWidLen = Len(Trim(Houdate.Text))
+        SelLen = Len(Trim(Houdate.Text))
         Houdate.SelectionStart = 0
-        Houdate.SelectionLength = WndWidLen
+        Houdate.SelectionLength = SelLen
 
     End Sub
 
@@ -320,12 +320,12 @@ subexit:
     End Sub
 
     Private Sub JambThick_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles JambThick.Enter
-        Dim WndWidLen As Integer
+        Dim SelLen As Integer
 
         JambThickOld = Val(Trim(JambThick.Text))
-        WndWidLen = Len(Trim(JambThick.Text))
+        SelLen = Len(Trim(JambThick.Text))
         JambThick.SelectionStart = 0
-        JambThick.SelectionLength = WndWidLen
+        JambThick.SelectionLength = SelLen
 
     End Sub
 
@@ -356,12 +356,12 @@ subexit:
     End Sub
 
     Private Sub JambDepth_Enter(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles JambDepth.Enter
-        Dim WndWidLen As Integer
+        Dim SelLen As Integer
 
         JambWidOld = Val(Trim(JambDepth.Text))
-        WndWidLen = Len(Trim(JambDepth.Text))
+        SelLen = Len(Trim(JambDepth.Text))
         JambDepth.SelectionStart = 0
-        JambDepth.SelectionLength = WndWidLen
+        JambDepth.SelectionLength = SelLen
 
     End Sub
 
