@@ -114,7 +114,7 @@ subexit:
         Dim att_temp As String = String.Empty
         Dim strKey As String
         Dim shtPos As Short
-        Dim WndWid As String
+        Dim UnitWidth As String
         Dim shtWinNo As Short
 
         WndKind = String.Empty
@@ -165,12 +165,12 @@ subexit:
                 ' Width is the text after the first colon, e.g. "右開:900" gives kind 片開, hinge 右,
                 ' width 900. With no colon InStr returns 0 and Mid takes the whole string.
                 shtPos = InStr(att_temp, ":")
-                WndWid = Mid(att_temp, shtPos + 1)
+                UnitWidth = Mid(att_temp, shtPos + 1)
 
                 Grid1.Text = Trim(WndKind)
 
                 Grid1.Row = 2
-                Grid1.Text = Trim(WndWid)
+                Grid1.Text = Trim(UnitWidth)
             Next
 
             Grid1.Row = 0
