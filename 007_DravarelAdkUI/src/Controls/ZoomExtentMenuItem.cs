@@ -45,7 +45,7 @@ namespace Dravarel.Adk.UI.Controls
 		/// <param name="e">Event arguments.</param>
 		protected override void OnClick(EventArgs e)
 		{
-			// ZoomExtent casts the viewer without a null check, so the item relies on staying
+			// ZoomExtent reads the viewer without a null check, so the item relies on staying
 			// disabled while no viewer is set.
 			ZoomExtentToolbarButton.ZoomExtent(victim);
 			base.OnClick(e);
