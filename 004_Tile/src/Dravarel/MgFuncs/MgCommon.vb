@@ -401,11 +401,11 @@ EndCheck:
             findcount = findcount + 1
             ReDim Preserve KeyPosition(findcount)
             FindPosition = InStr(SearchStart, InputString, KeyString) '指定文字の位置を検出
-            If FindPosition <= SearchStart Then
+            If FindPosition < SearchStart Then
                 Exit Do
             End If
             KeyPosition(findcount) = FindPosition
-            SearchStart = FindPosition
+            SearchStart = FindPosition + 1
         Loop Until SearchStart > MaxLen
         ' KeyPosition(1) holds the first match, e.g. "AB,CD" with key "," and index 1 gives "AB".
         OutputString = Left(InputString, KeyPosition(KeyStringIndex) - 1)
