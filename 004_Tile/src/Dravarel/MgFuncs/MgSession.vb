@@ -344,6 +344,8 @@ Friend Class Win32API
     ' Enumerate the top-level windows.
     ' For the window of the given process, obtain the window handle and thread ID.
     Dim renum As New EnumWindowsProc(AddressOf GetWindows)
+    s_gdsWindowHandle = IntPtr.Zero
+    s_gdsThreadId = 0
 
     ' 定義したコールバック関数にハンドルを渡す
     ' GetWindows関数がコールバック関数
