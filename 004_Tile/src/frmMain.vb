@@ -290,13 +290,16 @@ Friend Class frmMain
                 Follow.Add(cv(i).x, cv(i).y)
             Next
             Follow.DrawLines()
+            ppen.Dispose()
         End If
     End Sub
+
+    Private _Mutex As Threading.Mutex
 
     Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         ' The named mutex lets only one instance per process name run, and a second instance ends
         ' at once. WaitOne(0) does not wait.
-        Dim _Mutex As New Threading.Mutex(False, "Dravarel:Tool" & Diagnostics.Process.GetCurrentProcess.ProcessName)
+        _Mutex = New Threading.Mutex(False, "Dravarel:Tool" & Diagnostics.Process.GetCurrentProcess.ProcessName)
 
         If _Mutex.WaitOne(0, False) = False Then
             System.Windows.Forms.Application.ExitThread()
@@ -1061,7 +1064,11 @@ NEXTROW:
             GoTo ENDPROC
         End Try
         prompt = String.Empty
-        snapd = Cad.GetArg(cvTilePos, prompt, "タイルを割り付ける基準点を指示してください。", Snap.iAUTO)
+        Try
+            snapd = Cad.GetArg(cvTilePos, prompt, "タイルを割り付ける基準点を指示してください。", Snap.iAUTO)
+        Catch
+            snapd = Snapped.iERROR
+        End Try
         If snapd = Snapped.iQUIT Or snapd = Snapped.iDATA Or snapd = Snapped.iERROR Then
             status = 1
             DeselectAll()
@@ -1100,6 +1107,7 @@ NEXTROW:
                     tblk.Normalize()
                     TileSeg.Item(index) = tblk
                 Catch
+                    TileSeg.Item(index) = Nothing
                 End Try
             Next
             CurDelimit = 0
@@ -1118,7 +1126,9 @@ NEXTROW:
                     ChangeObject()
                 End If
 
-                GeomMGDS.BlockToPrimitives(TileSeg.Item(index))
+                If TileSeg.Item(index) IsNot Nothing Then
+                    GeomMGDS.BlockToPrimitives(TileSeg.Item(index))
+                End If
 
             Next
         End If
