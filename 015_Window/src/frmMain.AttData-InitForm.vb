@@ -11,6 +11,7 @@ Imports System.Runtime.InteropServices
 Partial Friend Class frmMain
 	Inherits System.Windows.Forms.Form
     Private WithEvents grid_rensou As System.Windows.Forms.DataGridView
+    Private hMutex As Threading.Mutex
 
     Private Sub AttData()
         Dim window_name As String = String.Empty
@@ -377,6 +378,7 @@ Partial Friend Class frmMain
                         d.NewPoint(orgx + BoxWidth - 100, o_y1)
                         d.Add(orgx + CloseWidth, o_y1)
                         d.DrawLines()
+                        I_pn.Dispose()
                     Case 5 '"片開" 
                         If strOpenList(nLoop) = "左" Then
                             d.NewPoint(orgx, hxx)
@@ -392,11 +394,13 @@ Partial Friend Class frmMain
                 orgx = orgx + BoxWidth + HouWidth
             Next nLoop
             '回旋位置
-            d = New Dravarel.MgFuncs.LinePoint(g, New Pen(Color.Red, 1))
+            Dim r_pn As New Pen(Color.Red, 1)
+            d = New Dravarel.MgFuncs.LinePoint(g, r_pn)
             ' The red marker sits at the offset point, at mid-depth in plan.
             d.NewPoint(-XOffWidth, hxx - YOffWidth)
             d.AddArc(20, 0, 0)
             d.DrawEllipse()
+            r_pn.Dispose()
         Else
             ' The elevation origin is the outer jamb corner, so the opening starts WakuWidth in
             ' from the left and bottom.
@@ -458,6 +462,7 @@ Partial Friend Class frmMain
                         d.AddStep(-CloseWidth, -HWidth * 0.5)
                         d.AddStep(CloseWidth, -HWidth * 0.5)
                         d.DrawLines()
+                        K_pn.Dispose()
 
                     Case 3  '"固定"
                         d.NewPoint(orgx + 50, WakuWidth + 50)
@@ -498,15 +503,19 @@ Partial Friend Class frmMain
                             d.AddStep(-BoxWidth, HWidth * 0.5)
                             d.DrawLines()
                         End If
+                        H_pn.Dispose()
                 End Select
                 orgx = orgx + BoxWidth + HouWidth
             Next
             '回旋位置
-            d = New Dravarel.MgFuncs.LinePoint(g, New Pen(Color.Red, 1))
+            Dim r_pn As New Pen(Color.Red, 1)
+            d = New Dravarel.MgFuncs.LinePoint(g, r_pn)
             d.NewPoint(-XOffWidth, -YOffWidth)
             d.AddArc(20, 0, 0)
             d.DrawEllipse()
+            r_pn.Dispose()
         End If
+        pn.Dispose()
 
         'ここまで座標つかみ
 
@@ -570,7 +579,7 @@ Partial Friend Class frmMain
 
     Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         '多重起動抑止対応
-        Dim hMutex As Threading.Mutex = New Threading.Mutex(False, "Dravarel:Tool" & Process.GetCurrentProcess.ProcessName)
+        hMutex = New Threading.Mutex(False, "Dravarel:Tool" & Process.GetCurrentProcess.ProcessName)
         ' WaitOne(0) does not wait. If another process of the same name already holds the mutex,
         ' this instance ends.
         If hMutex.WaitOne(0, False) = False Then
