@@ -75,15 +75,16 @@ Partial Friend Class frmMain
         End If
 		
 		Dim wc As Short = CShort(Val(WndNo.Text))
+		WndNo.Text = CStr(wc)
 		
 		Grid1.Cols = wc + 2
-        ' Without Preserve this clears every pane's open side. Indices run from 0 to wc, and panes
-        ' use 1 to wc; only newly added panes get a side again below.
-        ReDim strOpenList(wc)
+        ' Preserve keeps every existing pane's open side. Indices run from 0 to wc, and panes
+        ' use 1 to wc; only newly added panes get a side below.
+        ReDim Preserve strOpenList(wc)
 				
 		'現在のセル位置より小さい場合
-		If StrToDbl(WndNo.Text) < lngCurGrid Then
-			lngCurGrid = CInt(WndNo.Text)
+		If wc < lngCurGrid Then
+			lngCurGrid = wc
 			grid_rensou_CellClick(grid_rensou, New DataGridViewCellEventArgs(-1, -1))
 			
 		Else 
@@ -486,6 +487,8 @@ Namespace Dravarel
                 ' The session id is passed as lParam and compared with the process id of each
                 ' window.
                 lParam = mgSessionID
+                s_gdsWindowHandle = IntPtr.Zero
+                s_gdsThreadId = 0
                 ret = EnumWindows(lpEWP, lParam)
                 ' The callback leaves its result in the shared fields; if either one is zero, no
                 ' window was found.
