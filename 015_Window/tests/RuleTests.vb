@@ -149,6 +149,8 @@ Partial Public Class WindowTests
                     f.mnuSaveAs_Click(Nothing, EventArgs.Empty)
                     f.mnuOpen_Click(Nothing, EventArgs.Empty)
                     Assert.Equal({"片開", "左"}, {Cell(f, 1, 1), CType(Field(f, "strOpenList"), String())(1)})
+                    Leave(f, "WndNo", "4")   ' a pane added keeps the others' hinges
+                    Assert.Equal("左", CType(Field(f, "strOpenList"), String())(1))
                 Finally
                     f.Close()
                 End Try
@@ -200,6 +202,8 @@ Partial Public Class WindowTests
                     Leave(f, "WndWid", "")
                     Assert.Equal({"連窓数は10以下です。", "入力値が誤っています。", "入力値が誤っています。"}, dlg.Messages)
                     Assert.Equal({"3", "1600"}, {f.WndNo.Text, f.WndWid.Text})
+                    Leave(f, "WndNo", "2a")   ' pasted past the key filter: read as 2
+                    Assert.Equal("WINDOW:REN:3270:1250:PLAN", f.ObjNam.Text)
                 Finally
                     f.Close()
                 End Try
