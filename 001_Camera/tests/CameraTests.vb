@@ -55,7 +55,7 @@ Public Class CameraTests
     End Function
 
     <Fact>
-    Public Sub C1_SavesTheViewAsANumberedCameraOnANewCameraLayer()
+    Public Sub SavesTheViewAsANumberedCameraOnANewCameraLayer()
         Dim d = Run(Plan, {"Cameras", ""})
         Assert.Equal({"Camera Layer Name|Camera", "Save Camera As|Camera1"}, asked)
         Assert.Equal({"R*Proj", "R*ProjEx", "L*Camera"}, d.Where(Function(l) l.StartsWith("astyle <")).Select(Function(l) l.Split("'"c)(1)))
@@ -68,7 +68,7 @@ Public Class CameraTests
     End Sub
 
     <Fact>
-    Public Sub C2_FindsTheCameraLayerAndShowsTheCameraList()
+    Public Sub FindsTheCameraLayerAndShowsTheCameraList()
         Dim d = Run(Plan & "phase 2 5 4 1 Cams" & vbLf & "layer 5 Cams" & vbLf & "att L*Camera 4" & vbLf)
         Assert.True(haveCamDoc)
         Assert.Equal(5, camLayLink)
@@ -78,7 +78,7 @@ Public Class CameraTests
     End Sub
 
     <Fact>
-    Public Sub C2_WithoutADrawingWindowTheCameraPanelIsHiddenAndEmptied()
+    Public Sub WithoutADrawingWindowTheCameraPanelIsHiddenAndEmptied()
         camList = "old"
         Dim d = Run("layer 1 Plan" & vbLf)
         Assert.False(haveCamDoc)

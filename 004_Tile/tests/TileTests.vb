@@ -2,7 +2,7 @@ Imports System.Drawing
 Imports Dravarel.MGDS
 Imports Ifxlib.Geometry
 
-''' <summary>Tile's jobs (T1-T5) through frmMain on the CAD stand-in, then the rules they rest on.</summary>
+''' <summary>Tile's jobs through frmMain on the CAD stand-in, then the rules they rest on.</summary>
 Public Class TileTests
 
     Private Shared Function Open() As frmMain
@@ -44,7 +44,7 @@ Public Class TileTests
     End Function
 
     <Fact>
-    Public Sub T1_StartConnectsAndListsTheLineStyles()
+    Public Sub StartConnectsAndListsTheLineStyles()
         Ui.Run(Sub()
                    Dim f = Open()
                    Try
@@ -60,7 +60,7 @@ Public Class TileTests
     End Sub
 
     <Fact>
-    Public Sub T1_WithoutACadSessionTheToolSaysSoAndEnds()
+    Public Sub WithoutACadSessionTheToolSaysSoAndEnds()
         Ui.Run(Sub()
                    Stand.Start()
                    Environment.SetEnvironmentVariable("CADSTUB_DRAWING", Nothing)
@@ -86,7 +86,7 @@ Public Class TileTests
     End Sub
 
     <Fact>
-    Public Sub T2_PreviewFollowsKindAndPattern()
+    Public Sub PreviewFollowsKindAndPattern()
         Ui.Run(Sub()
                    Dim f = Open()
                    Try
@@ -108,7 +108,7 @@ Public Class TileTests
     End Sub
 
     <Fact>
-    Public Sub T3_DrawLaysTilesClippedToTheRectangle()
+    Public Sub DrawLaysTilesClippedToTheRectangle()
         Ui.Run(Sub()
                    Dim f = Open()
                    Try
@@ -127,7 +127,7 @@ Public Class TileTests
     End Sub
 
     <Fact>
-    Public Sub T4_CancelDeletesWhatTheRunMade()
+    Public Sub CancelDeletesWhatTheRunMade()
         Ui.Run(Sub()
                    Dim f = Open()
                    Dim clicker As New Timer With {.Interval = 1}
@@ -146,7 +146,7 @@ Public Class TileTests
     End Sub
 
     <Fact>
-    Public Sub T4_QuitAtThePickDrawsNothing()
+    Public Sub QuitAtThePickDrawsNothing()
         Ui.Run(Sub()
                    Dim f = Open()
                    Try
@@ -162,7 +162,7 @@ Public Class TileTests
     End Sub
 
     <Fact>
-    Public Sub T5_ExitFromTheMenuAndWhenTheCadProgramCloses()
+    Public Sub ExitFromTheMenuAndWhenTheCadProgramCloses()
         Ui.Run(Sub()
                    Dim f = Open()
                    f.mnuExit.PerformClick()

@@ -66,7 +66,7 @@ Public Class ExportTests
     End Sub
 
     <Fact>
-    Public Sub G1_ExportsTheChosenLayersAndWindowsWithTheirTransferDefinition()
+    Public Sub ExportsTheChosenLayersAndWindowsWithTheirTransferDefinition()
         Assert.Equal({"DRAWING Site Plan SITE", "DRAWING Ground Floor GF", "DRAWING Roof MicroGDS Export", "WINDOW GROUND"}, x.Lines("job.tdf"))
         Assert.Equal({"GROUND.wdf", "Ground_Floor.bif", "Roof.bif", "Site_Plan.bif", "job.log", "job.tdf", "session.man"},
                      Directory.GetFiles(x.Out).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))

@@ -1,7 +1,7 @@
 Imports Window.Dravarel.MgFuncs
 
 ''' <summary>
-''' Window's jobs (W1-W6) through frmMain's own code, on the CAD stand-in (stubs/cad): each test
+''' Window's jobs through frmMain's own code, on the CAD stand-in (stubs/cad): each test
 ''' gives the session a drawing and the user's picks, as README.md's start does.
 ''' </summary>
 Public Class WindowTests
@@ -55,7 +55,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub W1_StartConnectsAndDeclaresTheMnemonics()
+    Public Sub StartConnectsAndDeclaresTheMnemonics()
         Run(Sub()
                 Dim f = Start(Plan)
                 Try
@@ -72,7 +72,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub W2_PreviewFollowsTheChoices()
+    Public Sub PreviewFollowsTheChoices()
         Run(Sub()
                 Dim f = Start(Plan)
                 Try
@@ -100,7 +100,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub W3_DrawMakesTheWindowObjectWithItsAttributes()
+    Public Sub DrawMakesTheWindowObjectWithItsAttributes()
         Run(Sub()
                 Dim f = Start(Plan, "point 1000 500", "point 1000 1500")
                 Try
@@ -121,7 +121,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub W4_ReadFillsTheFormFromThePickedWindow()
+    Public Sub ReadFillsTheFormFromThePickedWindow()
         Dim obj = "object 1 WINDOW:REN:2540:1100:PLAN" & vbLf & "att R*WN 3連窓" & vbLf & "att R*HD 70" & vbLf &
                   "att R*W0 左開 : 800" & vbLf & "att R*W1 固定 : 800" & vbLf & "att R*W2 引違 : 800" & vbLf &
                   "att R*WW 2540" & vbLf & "att R*WH 1100" & vbLf & "att R*JW 100" & vbLf & "att R*JT 40" & vbLf &
@@ -144,7 +144,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub W5_SaveAsThenOpenBringsTheSetBack()
+    Public Sub SaveAsThenOpenBringsTheSetBack()
         Run(Sub()
                 Dim f = Start(Plan)
                 Dim mwn = Path.Combine(dir, "set.mwn")
@@ -168,7 +168,7 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub W6_ExitEndsTheSession()
+    Public Sub ExitEndsTheSession()
         Run(Sub()
                 ' As the program runs: the form's message loop, ended by the menu's 終了.
                 Dim f = Prepare(Plan)
