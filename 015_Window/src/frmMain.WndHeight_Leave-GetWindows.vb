@@ -83,8 +83,8 @@ Partial Friend Class frmMain
         ReDim Preserve strOpenList(wc)
 				
 		'現在のセル位置より小さい場合
-		If wc < lngCurGrid Then
-			lngCurGrid = wc
+		If StrToDbl(WndNo.Text) < lngCurGrid Then
+			lngCurGrid = CInt(WndNo.Text)
 			grid_rensou_CellClick(grid_rensou, New DataGridViewCellEventArgs(-1, -1))
 			
 		Else 

@@ -202,7 +202,7 @@ Partial Public Class WindowTests
                     Leave(f, "WndWid", "")
                     Assert.Equal({"連窓数は10以下です。", "入力値が誤っています。", "入力値が誤っています。"}, dlg.Messages)
                     Assert.Equal({"3", "1600"}, {f.WndNo.Text, f.WndWid.Text})
-                    Leave(f, "WndNo", "2a")   ' pasted past the key filter: read as 2
+                    Leave(f, "WndNo", "2a")   ' a letter after the count, which the key handler lets through: read as 2
                     Assert.Equal("WINDOW:REN:3270:1250:PLAN", f.ObjNam.Text)
                 Finally
                     f.Close()
