@@ -290,6 +290,9 @@ Module EXPORT
                 ' entries.
                 id = j + window_list(i).phases.offset
 
+                'a phase linked to no layer has no drawing to name, so it is not written
+                If find_layer(phase_list(id).drawing_index) < 0 Then Continue For
+
                 'write phase details to window file
                 PrintLine(windowFile, j + 1)
 
@@ -369,12 +372,12 @@ Module EXPORT
 
     End Sub
     ''' <summary>
-    ''' With no match the function returns 0, the default for Integer, so the first layer entry is
-    ''' used.
+    ''' With no match, such as 0 from an unlinked phase, the function returns -1.
     ''' </summary>
     Function find_layer(ByRef layer_number As Integer) As Integer
         'return index of layer in layer_list from link number in active store
         Dim i As Integer
+        find_layer = -1
         For i = 0 To layer_list_count - 1
             If layer_list(i).layer_number = layer_number Then
                 find_layer = i

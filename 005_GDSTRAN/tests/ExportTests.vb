@@ -96,6 +96,7 @@ Public Class ExportTests
         Assert.Equal({"0", "1500", "2000", "0"}, w(0).Split(" "c).Where(Function(s) s <> ""))
         Assert.Equal({"1", "Ground Floor GF", "E", "V", "Solid", "<none>", "-1", "5", "2", "EXCLUDE OBJECT  Door*", "INCLUDE OBJECT W*"}, w.Skip(1).Take(11))
         Assert.Equal({"2", "Site Plan SITE", "H", "V", "<none>", "<none>", "-1", "-1", "0"}, w.Skip(12).Take(9))
+        'the last: phase 4, linked to no layer, is left out
         Assert.Equal({"3", "Roof MicroGDS Export", "B", "I", "<none>", "<none>", "-1", "7", "0"}, w.Skip(21))
     End Sub
 
@@ -107,7 +108,7 @@ Public Class ExportTests
         Dim j = add_layer("Plan-1 A", 42, "")
         Assert.Equal(i + 1, j)
         Assert.Equal(j, find_layer(42))
-        Assert.Equal(0, find_layer(-7))
+        Assert.Equal(-1, find_layer(-7))
         mark_layer(42)
         td_path = Path.GetTempPath()
         td_file = "gdstran-" & Guid.NewGuid().ToString("N") & ".tdf"

@@ -27,7 +27,7 @@ public abstract class ColorMap
     ///     [0-255].  There is no upper limit for Solid Edge documents.
     ///     In both cases the lower limit is zero.
     /// </param>
-    public abstract int this[int index] { get; set; }
+    public abstract ColorDefinition this[int index] { get; set; }
 
     /// <summary>
     ///     Provides the color palette index assigned to a given color

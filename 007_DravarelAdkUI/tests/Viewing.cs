@@ -1,5 +1,7 @@
 using System;
+using System.Collections;
 using System.Drawing;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Dravarel.Adk;
@@ -136,12 +138,17 @@ namespace Dravarel.Adk.UI.Tests
 		{
 			ViewHistory history = new ViewHistory();
 			history.Viewer = viewer;
+			// the Previous button is given its history before it is put on a toolbar
+			PreviousViewToolbarButton back = new PreviousViewToolbarButton();
+			back.ViewHistory = history;
+			ToolBar bar = new ToolBar();
+			bar.Buttons.Add( back );
 			View a = viewer.View;
 			View b = a;
 			b.Center = new Point( 300, 0, 0 );
 			viewer.SetView( b );
-			Assert.True( history.PreviousExists );
-			history.Previous();
+			Assert.True( history.PreviousExists && back.Enabled );
+			typeof( ToolBar ).GetMethod( "OnButtonClick", BindingFlags.NonPublic | BindingFlags.Instance ).Invoke( bar, new object[] { new ToolBarButtonClickEventArgs( back ) } );
 			Assert.Equal( 0, viewer.View.Center.X, 6 );
 			Assert.True( history.NextExists );
 			history.Next();
@@ -365,6 +372,11 @@ namespace Dravarel.Adk.UI.Tests
 				Assert.True( marked( before, new Point( 1000, 0, 0 ) ) );
 				Assert.False( marked( before, new Point( 750, 250, 0 ) ) );
 			}
+			// the viewer hovered over hears keys and the wheel through a message filter, until it is closed
+			ArrayList filters = (ArrayList)typeof( Application ).GetField( "message_filters", BindingFlags.NonPublic | BindingFlags.Static ).GetValue( null );
+			Assert.Contains( viewer, filters.Cast<object>() );
+			viewer.Dispose();
+			Assert.DoesNotContain( viewer, filters.Cast<object>() );
 		}
 
 		[Fact]

@@ -83,7 +83,7 @@ namespace Dravarel.AdkImp.Tests
         }
 
         [Fact]
-        public void PhasesKeepTheirOrderAndStylesTheirNames()
+        public void PhasesKeepTheirOrderStylesTheirNamesAndThePaletteItsColours()
         {
             Document doc = Document.Create(session, "order");
             Window w = Window.Create(doc, "W");
@@ -93,6 +93,11 @@ namespace Dravarel.AdkImp.Tests
             Linestyle.Create(doc, "Dashed", new LinestyleDefinition());
             Assert.Equal("Dashed", doc.Linestyles.Single().Name);
             Assert.Throws<ArgumentException>(() => Linestyle.Create(doc, "Dashed", new LinestyleDefinition()));
+            ColorDefinition teal = ColorDefinition.FromArgb(unchecked((int)0xFF008080));
+            doc.ColorMap[9] = teal;
+            Assert.Equal(teal, doc.ColorMap[9]);
+            Assert.Equal(9, doc.ColorMap[teal]);
+            Assert.Equal(-1, doc.ColorMap[ColorDefinition.FromArgb(unchecked((int)0xFF123456))]);
         }
     }
 }

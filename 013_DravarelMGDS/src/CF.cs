@@ -172,7 +172,7 @@ namespace Dravarel.MGDS
 
 			// The returned Metafile owns the handle from here on; callers should dispose it when
 			// done.
-			hMeta = new Metafile(hmf,pfh);
+			hMeta = new Metafile(hmf,pfh,true);
 
 		} // GetObjectMetaFile
 
@@ -225,7 +225,7 @@ namespace Dravarel.MGDS
 			// 1440 units per inch, the same scale as every other metafile wrapper in this class.
 			pfh.Inch = (short)1440;
 			
-			hMeta = new Metafile(hmf,pfh);
+			hMeta = new Metafile(hmf,pfh,true);
 
 		} // GetManFileMetaFile
 
@@ -279,7 +279,7 @@ namespace Dravarel.MGDS
 			// 1440 logical units per inch; a 1440 by 720 rectangle is 1 inch by half an inch.
 			pfh.Inch = (short)1440;
 			
-			hMeta = new Metafile(hmf,pfh);
+			hMeta = new Metafile(hmf,pfh,true);
 
 		} // GetWndFileMetaFile
 
@@ -331,7 +331,7 @@ namespace Dravarel.MGDS
 			// 1440 units per inch.
 			pfh.Inch = (short)1440;
 
-			hMeta = new Metafile(hmf,pfh);
+			hMeta = new Metafile(hmf,pfh,true);
 
 		} // GetLyrFileMetaFile
 
@@ -381,7 +381,7 @@ namespace Dravarel.MGDS
 			// 1440 logical units per inch.
 			pfh.Inch = (short)1440;
 			
-			hMeta = new Metafile(hmf,pfh);
+			hMeta = new Metafile(hmf,pfh,true);
 
 		} // GetLyrFilenameMetaFile
 
@@ -426,7 +426,7 @@ namespace Dravarel.MGDS
 			pfh.Inch = (short)1440;
 
 			// Caller owns the Metafile and must dispose it, as the summary notes.
-			hMeta = new Metafile(hmf,pfh);
+			hMeta = new Metafile(hmf,pfh,true);
 
 		} // GetWindowMetaFile
 

@@ -16,6 +16,7 @@ namespace Dravarel.Adk.UI.Controls
 	public abstract class HistoryToolbarButton : ToolBarButton
 	{
 		private ViewHistory history;
+		private ToolBar hooked;
 
 
 		public HistoryToolbarButton()
@@ -62,10 +63,11 @@ namespace Dravarel.Adk.UI.Controls
 
 		protected virtual void Attach()
 		{
-			// Click events come from the owning toolbar, not from the button, so a button with no
-			// Parent yet gets no clicks.
-			if (Parent != null) {
-				Parent.ButtonClick += new ToolBarButtonClickEventHandler(buttonClick);
+			// Click events come from the owning toolbar, not from the button. A button given its
+			// history before it had a Parent hooks the toolbar when the history next changes.
+			if (Parent != null && hooked == null) {
+				hooked = Parent;
+				hooked.ButtonClick += new ToolBarButtonClickEventHandler(buttonClick);
 			}
 		}
 
@@ -75,8 +77,9 @@ namespace Dravarel.Adk.UI.Controls
 
 		protected virtual void Detach()
 		{
-			if (Parent != null) {
-				Parent.ButtonClick -= new ToolBarButtonClickEventHandler(buttonClick);
+			if (hooked != null) {
+				hooked.ButtonClick -= new ToolBarButtonClickEventHandler(buttonClick);
+				hooked = null;
 			}
 		}
 
@@ -167,6 +170,7 @@ namespace Dravarel.Adk.UI.Controls
 		private void nextChanged(object sender, EventArgs e)
 		{
 			// Called whenever the history's forward list changes, so the button tracks NextExists.
+			base.Attach();
 			Enabled = (ViewHistory != null && ViewHistory.NextExists);
 		}
 	}
@@ -224,6 +228,7 @@ namespace Dravarel.Adk.UI.Controls
 
 		private void previousChanged(object sender, EventArgs e)
 		{
+			base.Attach();
 			Enabled = (ViewHistory != null && ViewHistory.PreviousExists);
 		}
 	}

@@ -84,6 +84,11 @@ namespace Dravarel.Adk.UI.Controls
 		protected override void Dispose(bool disposing)
 		{
 			if( disposing ) {
+				// a viewer disposed with the pointer over it drops its message filter here
+				if( m_ouseWithin ) {
+					Application.RemoveMessageFilter(this);
+					m_ouseWithin = false;
+				}
 				if( overlays != null ) overlays.Dispose();
 				if( graphicsSupport != null ) graphicsSupport.Dispose();
 			}
@@ -114,7 +119,9 @@ namespace Dravarel.Adk.UI.Controls
 		protected override void OnLostFocus(EventArgs e)
 		{
 			base.OnLostFocus(e);
-			graphicsSupport.doFocus(Handle, false);
+			// a viewer disposed while it has the focus loses it after its support is gone
+			if( graphicsSupport != null )
+				graphicsSupport.doFocus(Handle, false);
 		}
 	
 		/// <summary>
